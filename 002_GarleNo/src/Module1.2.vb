@@ -42,6 +42,15 @@ Module Module1
     Public reajuste As Boolean = False
     Public h1(2) As Double
     Public za(2, 10) As Single
+    Public t, dt, iinter As Single
+    Public itg, caso, nodoF4, tramoF3, Rapidez, RowIndex, inn As Integer
+    Public detenido, terminar, F3activo, F4activo As Boolean
+    Public puntos(2), limx(2) As Integer
+    Public acor(2), hn(2), perd(2) As Single
+    Public cdn(48) As Integer
+    Public revoluc(32767, 14) As Single
+    Public lista As New LinkedList(Of Integer)
+    Public CurvasWHT As New List(Of Double(,))
 
     ''' <summary>
     ''' Resizes nudos to rows 0 to NuevaD and keeps the leading rows. Array.Copy treats a

@@ -89,4 +89,39 @@ Partial Module Module1
 
     End Function
 
+    ''' <summary>
+    ''' ShowMsg with no question.
+    ''' </summary>
+    Public Function ShowMsg(ByVal Text As String, _
+                            ByVal Icon As ShowMsgImage, _
+                            ByVal Title As String) _
+                            As DialogResult
+        Return ShowMsg(Text, "", Icon, Title)
+    End Function
+
+    ''' <summary>
+    ''' Initial (steady) state: hn, qn and perd, in SI units.
+    ''' </summary>
+    Public Sub calpre1()
+    End Sub
+
+    ''' <summary>
+    ''' Reports the incompatibilities of the initial state. flag comes back non-zero when the
+    ''' simulation may go on.
+    ''' </summary>
+    Public Sub DErrorCH(ByVal LCT As Integer, ByRef flag As Short)
+    End Sub
+
+    ''' <summary>
+    ''' Fills h(1..nn) with the initial head of each node.
+    ''' </summary>
+    Public Sub CalcularHo(ByVal nn As Integer, ByVal nt As Integer, ByVal h() As Single)
+    End Sub
+
+    ''' <summary>
+    ''' The largest L/a (lamaxt) and its pipe (cman), and the largest step count (cstrmax).
+    ''' </summary>
+    Public Sub Detcstrmax(ByRef cstrmax As Integer, ByRef lamaxt As Single, ByRef cman As Integer)
+    End Sub
+
 End Module

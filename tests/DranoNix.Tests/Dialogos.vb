@@ -1,0 +1,49 @@
+' Test helper: answers the modal ShowMsg dialogs that a job opens, so that no test hangs.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Module Dialogos
+
+    ''' <summary>
+    ''' Runs accion and answers every ShowMsg dialog it opens with respuesta. Returns the message
+    ''' texts in the order they were shown.
+    ''' </summary>
+    Function Responder(ByVal accion As Action, Optional ByVal respuesta As DialogResult = DialogResult.OK) As List(Of String)
+        Dim textos As New List(Of String)
+        Dim reloj As New Timer()
+        reloj.Interval = 30
+        AddHandler reloj.Tick, Sub()
+                                   For Each f As ShowMsgForm In Application.OpenForms.OfType(Of ShowMsgForm)().ToList()
+                                       If f.Visible AndAlso f.DialogResult = DialogResult.None Then
+                                           textos.Add(f.TextLabel.Text)
+                                           f.DialogResult = respuesta
+                                       End If
+                                   Next
+                               End Sub
+        reloj.Start()
+        Try
+            accion()
+        Finally
+            reloj.Stop()
+            reloj.Dispose()
+        End Try
+        Return textos
+    End Function
+
+    ''' <summary>
+    ''' Form1 as the program starts it: shown, so that Form1_Load fills the preset network.
+    ''' </summary>
+    Function Principal() As Form1
+        Dim f As New Form1()
+        f.WindowState = FormWindowState.Normal
+        f.Show()
+        Application.DoEvents()
+        Return f
+    End Function
+
+    Sub Cerrar()
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            f.Dispose()
+        Next
+    End Sub
+
+End Module
