@@ -30,9 +30,14 @@ Module Dialogos
     End Function
 
     ''' <summary>
-    ''' Form1 as the program starts it: shown, so that Form1_Load fills the preset network.
+    ''' Form1 as the program starts it: shown, so that Form1_Load fills the preset network. Form1_Load
+    ''' runs once a process in the program; here the module state it expects is put back first.
     ''' </summary>
     Function Principal() As Form1
+        ReDim rmax(40), rmin(40)
+        t = 0
+        cstra = 0
+        lista.Clear()
         Dim f As New Form1()
         f.WindowState = FormWindowState.Normal
         f.Show()
