@@ -38,14 +38,12 @@ Partial Class ShowMsgForm
         '
         'TextLabel
         '
-        Me.TextLabel.AutoSize = True
         Me.TextLabel.Location = New System.Drawing.Point(56, 12)
         Me.TextLabel.MaximumSize = New System.Drawing.Size(560, 0)
         Me.TextLabel.Name = "TextLabel"
         '
         'QuestionTextLabel
         '
-        Me.QuestionTextLabel.AutoSize = True
         Me.QuestionTextLabel.MaximumSize = New System.Drawing.Size(560, 0)
         Me.QuestionTextLabel.Name = "QuestionTextLabel"
         '

@@ -15,28 +15,20 @@ Public Class ShowMsgForm
     End Sub
 
     ''' <summary>
-    ''' Fits the dialog to its text: the question under the message, the visible buttons in a row
-    ''' at the bottom right.
+    ''' Fits the dialog to its text: the question under the message, the buttons in a row at the
+    ''' bottom right, Button1 rightmost (a hidden button leaves its slot empty).
     ''' </summary>
     Public Sub SizeForm()
-        Dim ancho, alto, x As Integer
-        Dim b As Button
+        Dim ancho, alto As Integer
 
+        TextLabel.Size = TextLabel.GetPreferredSize(New Size(560, 0))
         QuestionTextLabel.Location = New Point(TextLabel.Left, TextLabel.Bottom + 10)
-        ancho = Math.Max(TextLabel.Right, QuestionTextLabel.Right) + 12
+        QuestionTextLabel.Size = QuestionTextLabel.GetPreferredSize(New Size(560, 0))
+        ancho = Math.Max(Math.Max(TextLabel.Right, QuestionTextLabel.Right), 3 * (Button1.Width + 8)) + 12
         alto = Math.Max(MessagePictureBox.Bottom, QuestionTextLabel.Bottom) + 12
-        x = 0
-        For Each b In New Button() {Button3, Button2, Button1}
-            If b.Visible Then x = x + b.Width + 8
-        Next
-        ancho = Math.Max(ancho, x + 12)
-        x = ancho - 12
-        For Each b In New Button() {Button3, Button2, Button1}
-            If b.Visible Then
-                b.Location = New Point(x - b.Width, alto)
-                x = x - b.Width - 8
-            End If
-        Next
+        Button1.Location = New Point(ancho - 12 - Button1.Width, alto)
+        Button2.Location = New Point(Button1.Left - 8 - Button2.Width, alto)
+        Button3.Location = New Point(Button2.Left - 8 - Button3.Width, alto)
         Me.ClientSize = New Size(ancho, alto + Button1.Height + 12)
     End Sub
 
