@@ -166,6 +166,8 @@ Public Class Form1
         cdn(35) = 11
         cdn(36) = 5
         cdn(37) = 5
+        ' Form9's rows for type 40 write fields 1 to 4, 7 and 8.
+        cdn(40) = 8
         cdn(48) = 67
 
         inn = 1

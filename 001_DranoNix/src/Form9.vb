@@ -50,12 +50,12 @@ Public Class Form9
         ' cnudo rows and row i - 1 is node i.
         rows1 = myDataTable.Select(Nothing, Nothing, DataViewRowState.CurrentRows)
 
-        ' nudo and zn are refilled below and need no old values. tnudo and ijoe keep theirs
-        ' because CambiarTipoDeNodo reads the old type and the offsets. ijoe holds cnudo + 1
+        ' All four keep their old values, so a refused OK loses no name or elevation, and
+        ' CambiarTipoDeNodo reads the old type and the offsets. ijoe holds cnudo + 1
         ' entries, so ijoe(cnudo + 1) marks the end of ee.
-        ReDim nudo(cnudo)
+        ReDim Preserve nudo(cnudo)
         ReDim Preserve tnudo(cnudo)
-        ReDim zn(cnudo)
+        ReDim Preserve zn(cnudo)
         ReDim Preserve ijoe(cnudo + 1)
 
         err = 0
@@ -80,10 +80,9 @@ Public Class Form9
                 ' tested. Types 28 to 31, 33, 36 to 39, those above 48 and those below 0 are
                 ' ignored, and the node keeps its previous type.
                 Select Case rowA(2)
-                    Case 13 To 24, 32, 48
-                        ' Only pump types get their storage rebuilt here. Other accepted types are
-                        ' written to tnudo directly; their rebuild is done in
-                        ' DataGridView1_CurrentCellChanged.
+                    Case 0 To 27, 32, 34, 35, 40 To 48
+                        ' Every accepted type gets its storage rebuilt here, for a type typed just
+                        ' before OK that DataGridView1_CurrentCellChanged has not applied.
                         nr = tnudo(i)
                         tnudo(i) = rowA(2)
                         j = tnudo(i)
@@ -99,8 +98,6 @@ Public Class Form9
 
                     Case Is < 0
 
-                    Case Else
-                        tnudo(i) = rowA(2)
                 End Select
                 ' Set for every node, whether or not anything changed.
                 HuboCambios = True
@@ -220,6 +217,10 @@ Public Class Form9
         PorTipoDeNodo(1)
         DataGridView1.DataSource = myDataTable
         DataGridView1.Columns("Описание").ReadOnly = True
+        ' Grid row i - 1 must stay node i (DataGridView1_CurrentCellChanged), so no sorting here either.
+        For Each c As DataGridViewColumn In DataGridView1.Columns
+            c.SortMode = DataGridViewColumnSortMode.NotSortable
+        Next
         DataGridView1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
 
         ' jprevio = 0 means the previous cell is not the type column, so the first
@@ -594,6 +595,16 @@ Public Class Form9
             End Select
 
         Else
+            ' This reverses the 9 to 12 move below, before the cut loses fields 28 to 31: valve
+            ' fields 7 to 9 go back to 1 to 3, and the pairs at 12 to 31 move down by 4.
+            If viejo = 12 And nuevo = 9 Then
+                ee(ijoe(i) + 1) = ee(ijoe(i) + 7)
+                ee(ijoe(i) + 2) = ee(ijoe(i) + 8)
+                ee(ijoe(i) + 3) = ee(ijoe(i) + 9)
+                For j = 8 To 27
+                    ee(ijoe(i) + j) = ee(ijoe(i) + j + 4)
+                Next
+            End If
             ' The new array is sized to the new total. Example: with ijoe(cnudo + 1) = 20 and a
             ' block growing from 6 to 16 fields, dtt = -10 and neema gets indices up to 30.
             ReDim neema(ijoe(cnudo + 1) - dtt)
@@ -618,7 +629,7 @@ Public Class Form9
                 Next m
                 ' This walks downward from the new end. Each value comes from -dtt places lower in
                 ' the old array, since dtt is negative here.
-                For m = ijoe(cnudo + 1) To ijoe(i + 1) Step -1
+                For m = ijoe(cnudo + 1) To ijoe(i + 1) + 1 Step -1
                     neema(m) = ee(m + dtt)
                 Next m
             Else
@@ -692,7 +703,8 @@ Public Class Form9
                         ' to 9 (see nfe(12, 5 to 7)). They are moved there, and the first four
                         ' slots are cleared for the absorber rows.
                         Case 12
-                            For j = 12 To 31
+                            ' Downward, so no pair is overwritten before it is copied.
+                            For j = 31 To 12 Step -1
                                 ee(ijoe(i) + j) = ee(ijoe(i) + j - 4)
                             Next
 
@@ -729,15 +741,8 @@ Public Class Form9
                     End Select   '11
                 Case 12
                     Select Case nuevo
-                        ' This reverses the 9 to 12 move: valve fields 7 to 9 go back to 1 to 3,
-                        ' and the later fields move down by 4.
+                        ' The fields were moved before the block was cut (above).
                         Case 9
-                            ee(ijoe(i) + 1) = ee(ijoe(i) + 7)
-                            ee(ijoe(i) + 2) = ee(ijoe(i) + 8)
-                            ee(ijoe(i) + 3) = ee(ijoe(i) + 9)
-                            For j = 8 To 23
-                                ee(ijoe(i) + j) = ee(ijoe(i) + j + 4)
-                            Next
 
                         Case Else
                             For j = ijoe(i) + 1 To ijoe(i + 1)

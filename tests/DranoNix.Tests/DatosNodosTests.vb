@@ -1,0 +1,159 @@
+' Входни данни > За възлите: Form9 (names, types, elevations, parameters) and Form14 (closure laws)
+' must leave every node's data in its own block of ee, where Form1.dnudose prints it.
+Public Class DatosNodosTests
+    Implements IDisposable
+
+    ' Form1_Load's rmax/rmin loop runs to 40, but an earlier Form1_Load cut them to 5 entries and
+    ' a second Form1 then fails; they get back the size a fresh start gives them.
+    Public Sub New()
+        ReDim rmax(40), rmin(40)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Cerrar()
+        ReDim rmax(40), rmin(40)
+    End Sub
+
+    Private Function Abrir(ByVal p As Form1) As Form9
+        p.MenuItem8.PerformClick()
+        Application.DoEvents()
+        Return Application.OpenForms.OfType(Of Form9)().Last()
+    End Function
+
+    ' Types the name Вi and the elevation 100 + i into every row, and type t(i) where given.
+    Private Sub Llenar(ByVal f As Form9, ByVal ParamArray t() As Integer)
+        For i As Integer = 1 To cnudo
+            f.DataGridView1.Rows(i - 1).Cells(1).Value = "В" & i
+            f.DataGridView1.Rows(i - 1).Cells(4).Value = 100 + i
+            If i <= t.Length Then f.DataGridView1.Rows(i - 1).Cells(2).Value = t(i - 1)
+        Next
+    End Sub
+
+    Private Sub Ir(ByVal f As Form9, ByVal i As Integer)
+        f.DataGridView1.CurrentCell = f.DataGridView1.Rows(i - 1).Cells(1)
+        Application.DoEvents()
+    End Sub
+
+    Private Function Informe(ByVal p As Form1) As String
+        Global.DranoNix.My.MyProject.Forms.Form10.TextBox1.Text = ""
+        p.dnudose()
+        Return Global.DranoNix.My.MyProject.Forms.Form10.TextBox1.Text
+    End Function
+
+    <Fact>
+    Public Sub OKGuardaNombresКотиИТипове()
+        Dim p As Form1 = Principal()
+        Dim f As Form9 = Abrir(p)
+        ' The rows must stay node order: no header click may sort them.
+        For Each c As DataGridViewColumn In f.DataGridView1.Columns
+            Assert.Equal(DataGridViewColumnSortMode.NotSortable, c.SortMode)
+        Next
+        ' Types typed and OK pressed at once still get their blocks rebuilt.
+        Llenar(f, 0, 0, 9, 0, 40, 0, 7)
+        Assert.Empty(Responder(Sub() f.Button2.PerformClick()))
+        Assert.True(f.IsDisposed)
+        Assert.Equal("В9", nudo(9))
+        Assert.Equal(104.0F, zn(4))
+        Assert.Equal(9, tnudo(3))
+        Assert.Equal(40, tnudo(5))
+        Assert.Equal(27, ijoe(4) - ijoe(3))
+        Assert.Equal(8, ijoe(6) - ijoe(5))
+        Assert.Equal(7 + 27 + 8, ijoe(cnudo + 1))
+        Assert.Equal(ijoe(cnudo + 1), ee.GetUpperBound(0))
+
+        ' Type 40's six rows go to fields 1 to 4, 7 and 8 of node 5, and node 6 keeps its field.
+        ee(ijoe(6) + 1) = 55
+        f = Abrir(p)
+        Ir(f, 5)
+        Assert.Equal(6, f.DataGridView2.RowCount)
+        For r As Integer = 0 To 5
+            f.DataGridView2.Rows(r).Cells(1).Value = CStr(r + 1)
+        Next
+        GetType(Form9).GetMethod("DataGridView2_Leave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+            .Invoke(f, {Nothing, EventArgs.Empty})
+        Assert.Equal({0, 1, 2, 3, 4, 0, 0, 5, 6}, Enumerable.Range(0, 9).Select(Function(k) CInt(ee(ijoe(5) + k))).ToArray())
+        Assert.Equal(55.0F, ee(ijoe(6) + 1))
+    End Sub
+
+    <Fact>
+    Public Sub ПразнаКлеткаСеОтказваБезЗагубаНаДанни()
+        Dim p As Form1 = Principal()
+        Dim f As Form9 = Abrir(p)
+        Llenar(f)
+        Responder(Sub() f.Button2.PerformClick())
+
+        f = Abrir(p)
+        f.DataGridView1.Rows(6).Cells(1).Value = DBNull.Value
+        f.DataGridView1.Rows(2).Cells(4).Value = 7
+        Dim textos As List(Of String) = Responder(Sub() f.Button2.PerformClick())
+        Assert.Single(textos)
+        Assert.Contains("Остават непопълнени полета", textos(0))
+        Assert.False(f.IsDisposed)
+        f.Button1.PerformClick()
+        For i As Integer = 1 To cnudo
+            Assert.Equal("В" & i, nudo(i))
+            Assert.Equal(100.0F + i, zn(i))
+        Next
+    End Sub
+
+    ' Closure law of node 4 kept through 9 -> 12 -> 9 while node 5's law stays untouched.
+    <Fact>
+    Public Sub ЗаконЗаЗатварянеОставаПриСмянаНаТипа()
+        Dim p As Form1 = Principal()
+        Dim f As Form9 = Abrir(p)
+        Llenar(f, 0, 0, 0, 9, 9)
+        Responder(Sub() f.Button2.PerformClick())
+
+        For Each nd As Integer In {4, 5}
+            f = Abrir(p)
+            Ir(f, nd)
+            Dim l As New Form14
+            l.Show()
+            For k As Integer = 1 To 10
+                l.DataGridView2.Rows.Add(CStr(k * nd), CStr(100 - k - nd))
+            Next
+            l.Button2.PerformClick()
+            f.Button1.PerformClick()
+        Next
+        Dim antes As String = Informe(p)
+        Assert.Contains(Format(40.0F, "####0.00") & vbTab & vbTab & Format(86.0F, "####0.00"), antes)
+
+        For Each t As Integer In {12, 9}
+            f = Abrir(p)
+            f.DataGridView1.Rows(3).Cells(2).Value = t
+            Responder(Sub() f.Button2.PerformClick())
+            Assert.Equal(t, tnudo(4))
+            Assert.Equal(cdn(t), ijoe(5) - ijoe(4))
+            Dim texto As String = Informe(p)
+            Dim n4 As Integer = texto.IndexOf("В4"), n5 As Integer = texto.IndexOf("В5")
+            Assert.Equal(antes.Substring(antes.IndexOf("В5")), texto.Substring(n5))
+            For k As Integer = 1 To 10
+                Assert.Contains(Format(4.0F * k, "####0.00") & vbTab & vbTab & Format(96.0F - k, "####0.00"), texto.Substring(n4, n5 - n4))
+            Next
+        Next
+        Assert.Equal(antes, Informe(p))
+    End Sub
+
+    ' A growing block starts its new fields at zero, and later nodes keep their values.
+    <Fact>
+    Public Sub РастящБлокНеКопираЧуждиПолета()
+        Dim p As Form1 = Principal()
+        Dim f As Form9 = Abrir(p)
+        Llenar(f, 0, 4)
+        Responder(Sub() f.Button2.PerformClick())
+        For k As Integer = 1 To 13
+            ee(ijoe(2) + k) = k
+        Next
+        ee(ijoe(3) + 1) = 33
+
+        f = Abrir(p)
+        f.CambiarTipoDeNodo(2, 4, 2)
+        Assert.Equal(36, ijoe(3) - ijoe(2))
+        For k As Integer = 1 To 36
+            Assert.Equal(If(k <= 13, k, 0), CInt(ee(ijoe(2) + k)))
+        Next
+        Assert.Equal(33.0F, ee(ijoe(3) + 1))
+        Assert.Equal(ijoe(cnudo + 1), ee.GetUpperBound(0))
+    End Sub
+
+End Class
