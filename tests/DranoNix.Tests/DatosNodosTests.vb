@@ -3,15 +3,8 @@
 Public Class DatosNodosTests
     Implements IDisposable
 
-    ' Form1_Load's rmax/rmin loop runs to 40, but an earlier Form1_Load cut them to 5 entries and
-    ' a second Form1 then fails; they get back the size a fresh start gives them.
-    Public Sub New()
-        ReDim rmax(40), rmin(40)
-    End Sub
-
     Public Sub Dispose() Implements IDisposable.Dispose
         Cerrar()
-        ReDim rmax(40), rmin(40)
     End Sub
 
     Private Function Abrir(ByVal p As Form1) As Form9
