@@ -1049,7 +1049,7 @@ titulo: '------------------------------------------
 
                     contsv += 1
 
-                    dato1 = vbTab & "Тип спирателен кран = " & tvalvula(ee(j + 1))
+                    dato1 = vbTab & "Тип спирателен кран = " & tvalvula(ee(j + 1) - 1)
 
                     Form10.TextBox1.Text += Newline & Format(contsv, "d") & vbTab & _
                            Strings.Right(Space(19) & nudo(i), 19) & vbTab & _
@@ -1098,7 +1098,7 @@ titulo: '------------------------------------------
                     Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Налягане на задействане = " & Format(ee(j + 2), "###0.00 м")
                     Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Дебит при пределно отваряне = " & Format(ee(j + 4), "#####0.00") & " л/с"
                     Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Налягане на пределно отваряне = " & Format(ee(j + 3), "###0.00 м")
-                    Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Тип спирателен кран = " & tvalvula(ee(j + 7))
+                    Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Тип спирателен кран = " & tvalvula(ee(j + 7) - 1)
                     Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Диаметър на спирателния кран = " & Format(ee(j + 8), "####0.00")
                     Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Диаграма на затваряне                 "
                     Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Време (с)" & vbTab & "Степен на отваряне (%)"
@@ -1154,8 +1154,8 @@ titulo: '------------------------------------------
                         Case 15
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Диаметър на байпаса = " & Format(ee(j + 38), "####0.00") & " мм"
                         Case 16, 48
-                            ' For types 16 and 48 the stored valve type is one higher than the
-                            ' tvalvula index. Types 9 and 12 index tvalvula directly.
+                            ' As for every type, the stored valve type is one higher than the
+                            ' tvalvula index (Form9 stores the 1-based position).
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Тип затворен орган: " & tvalvula(ee(j + 39) - 1)
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Диаметър на спирателния кран = " & Format(ee(j + 38), "####0.00") & " мм"
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Диаграма на затваряне                 "

@@ -149,4 +149,19 @@ Public Class DatosNodosTests
         Assert.Equal(ijoe(cnudo + 1), ee.GetUpperBound(0))
     End Sub
 
+    <Fact>
+    Public Sub ИнформеНомбраЕлТипоДеВалвулаЕлегидо()
+        Dim p As Form1 = Principal()
+        Dim f As Form9 = Abrir(p)
+        Llenar(f, 0, 0, 9)
+        Responder(Sub() f.Button2.PerformClick())
+        f = Abrir(p)
+        Ir(f, 3)
+        f.DataGridView2.Rows(0).Cells(1).Value = tvalvula(6)
+        f.DataGridView2.Rows(1).Cells(1).Value = "300"
+        GetType(Form9).GetMethod("DataGridView2_Leave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+            .Invoke(f, {Nothing, EventArgs.Empty})
+        Assert.Contains("Тип спирателен кран = Игла", Informe(p))
+    End Sub
+
 End Class
