@@ -1049,7 +1049,7 @@ titulo: '------------------------------------------
 
                     contsv += 1
 
-                    dato1 = vbTab & "Тип спирателен кран = " & tvalvula(ee(j + 1) - 1)
+                    dato1 = vbTab & "Тип спирателен кран = " & tvalvula(Math.Max(ee(j + 1) - 1, 0))
 
                     Form10.TextBox1.Text += Newline & Format(contsv, "d") & vbTab & _
                            Strings.Right(Space(19) & nudo(i), 19) & vbTab & _
@@ -1098,7 +1098,7 @@ titulo: '------------------------------------------
                     Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Налягане на задействане = " & Format(ee(j + 2), "###0.00 м")
                     Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Дебит при пределно отваряне = " & Format(ee(j + 4), "#####0.00") & " л/с"
                     Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Налягане на пределно отваряне = " & Format(ee(j + 3), "###0.00 м")
-                    Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Тип спирателен кран = " & tvalvula(ee(j + 7) - 1)
+                    Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Тип спирателен кран = " & tvalvula(Math.Max(ee(j + 7) - 1, 0))
                     Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Диаметър на спирателния кран = " & Format(ee(j + 8), "####0.00")
                     Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Диаграма на затваряне                 "
                     Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Време (с)" & vbTab & "Степен на отваряне (%)"
@@ -1155,7 +1155,8 @@ titulo: '------------------------------------------
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Диаметър на байпаса = " & Format(ee(j + 38), "####0.00") & " мм"
                         Case 16, 48
                             ' As for every type, the stored valve type is one higher than the
-                            ' tvalvula index (Form9 stores the 1-based position).
+                            ' tvalvula index (Form9 stores the 1-based position; for 9 and 12 a
+                            ' zero shows the first entry, as in Form9).
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Тип затворен орган: " & tvalvula(ee(j + 39) - 1)
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Диаметър на спирателния кран = " & Format(ee(j + 38), "####0.00") & " мм"
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Диаграма на затваряне                 "
