@@ -175,7 +175,7 @@ Public Class Form8
                      cc, dia, formula, reajuste, ket7)
             Else
                 mensaje = 2
-                pantalla3(mensaje, 0, envsze, 0, eps, DIFMAX, nudo(iflag))
+                pantalla3(mensaje, 0, envsze, 0, eps, DIFMAX, nudo(perm(iflag)))
             End If
 
             rcu()
@@ -189,7 +189,7 @@ Public Class Form8
     ''' for the Newton loop in ahps. Here hd in cvcse is an absolute head, not an increment.
     ''' </summary>
     Public Sub ahai(ByVal cnudo As Integer, ByVal ctramo As Integer, ByVal _
-                   envsze As Integer, ByVal iflag As Short, ByVal nudos(,) As Integer, _
+                   envsze As Integer, ByRef iflag As Short, ByVal nudos(,) As Integer, _
                    ByVal TTRAMO() As Integer, ByVal indice() As Integer, ByVal dia() As Single, _
                    ByVal longi() As Single, ByVal QDISTR() As Single, ByVal k() As Single, _
                    ByVal zn() As Single, ByVal tnudo() As Integer, ByVal ee() As Single, _
@@ -1846,7 +1846,7 @@ Convergido:
     ''' Cholesky factorization of the symmetric envelope matrix in place. diag receives the diagonal
     ''' of L, and env receives the rows of L below it.
     ''' </summary>
-    Public Sub esfct(ByVal cnudo As Integer, ByVal xenv() As Integer, ByVal env() As Single, ByVal diag() As Single, ByVal iflag As Short)
+    Public Sub esfct(ByVal cnudo As Integer, ByVal xenv() As Integer, ByVal env() As Single, ByVal diag() As Single, ByRef iflag As Short)
         Dim i, contor As Integer
 
         ' If the first pivot is not positive, execution goes straight to Singular with i still 0.
