@@ -206,8 +206,10 @@ Public Class DatosNodos
         End If
 
         ' PorTipoDeNodo only adds rows. Both detail tables must be emptied first, or the previous
-        ' node's data would stay in the grids.
+        ' node's data would stay in the grids. The curve grid is unbound before its table is
+        ' emptied, so that it does not leave a cell of a row that is gone.
         DataGridView2.Rows.Clear()
+        DataGridView3.DataSource = Nothing
         myDataTable2.Clear()
         ' clear previous data upon selection of new cell (node)
         nodo = i

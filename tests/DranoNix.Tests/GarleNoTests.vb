@@ -108,6 +108,10 @@ Public Class GarleNoTests
         dn.DataGridView1.CurrentCell = dn.DataGridView1(1, 1)
         Assert.Equal("Кота водно ниво (м)", dn.DataGridView2.Rows(3).Cells(0).Value)
         Assert.Equal(5, CType(dn.DataGridView3.DataSource, DataTable).Rows.Count)
+        dn.DataGridView3.CurrentCell = dn.DataGridView3(1, 2)
+        dn.DataGridView1.CurrentCell = dn.DataGridView1(1, 2)
+        Assert.Equal(3, nodo)
+        Assert.Null(dn.DataGridView3.DataSource)
         Dim textos As List(Of String) = Responder(Sub() dn.Button2.PerformClick())
         Assert.Contains("демонстративна версия", textos(0))
     End Sub
