@@ -168,7 +168,7 @@ Public Class Form8
                  qdistr, k, zn, tnudo, ee, ijoe, invp, perm, xenv, h1, ket7)
 
             ' Iteration runs only after a successful first factorization. Otherwise message 2 is
-            ' shown for node nudo(iflag).
+            ' shown for the node at row iflag of the solver's order, nudo(perm(iflag)).
             If iflag = 0 Then
                 ahps(cnudo, ctramo, envsze, maxiter, eps, 10, nudos, longi, qdistr, _
                      TTRAMO, indice, k, zn, tnudo, ee, ijoe, h1, invp, perm, xenv, qo, rhs, _
@@ -1370,7 +1370,7 @@ Goven:
                 esfct(cnudo, xenv, senv, sdiag, iflag) ' factoriza la matriz
                 If iflag <> 0 Then
                     mensaje = 2
-                    pantalla3(mensaje, 0, envsze, 0, eps, diferencia, nudo(iflag))
+                    pantalla3(mensaje, 0, envsze, 0, eps, diferencia, nudo(perm(iflag)))
                 End If
 
                 elslv(cnudo, xenv, senv, sdiag, rhs) ' avanza sustituye
