@@ -35,7 +35,7 @@ Public Class GarleNoTests
         Assert.InRange(CSng(log.Rows(log.Rows.Count - 1)(2)), 0, 0.005)
         ' Continuity (l/s): В1, В2, В3 take 20, 25, 15; pump and reservoir give the 60.
         Assert.Equal(20, qo(1) - qo(2) - qo(4), 2)
-        Assert.Equal(25, qo(2) + qo(5) * -1 - qo(3), 2)
+        Assert.Equal(25, qo(2) - qo(5) - qo(3), 2)
         Assert.Equal(15, qo(3) + qo(4), 2)
         Assert.Equal(60, qo(1) - qo(5), 2)
         Assert.Equal(130, h1(1), 3)
