@@ -103,6 +103,59 @@ Public Class CondicionesInicialesTests
     End Sub
 
     <Fact>
+    Public Sub PerdidasHazenWilliamsYDarcyWeisbach()
+        Dim f As Form1 = Principal()
+        Dim d As Double = 0.7437, q As Double = 0.28026, fr As Double
+        cc(1) = 120
+        formula = "H"
+        cu()
+        calpre1()
+        rcu()
+        ' Textbook Hazen-Williams: hf = 10.67 L Q^1.852 / (C^1.852 D^4.87); this program's
+        ' constant differs by about 2 % in Q.
+        Assert.InRange(perd(1) / (10.67 * 1280 * q ^ 1.852 / (120 ^ 1.852 * d ^ 4.87)), 0.95, 1.05)
+        ' Darcy-Weisbach with 0.1 mm roughness and the Swamee-Jain friction factor at this flow.
+        cc(1) = 0.1
+        formula = "D"
+        cu()
+        calpre1()
+        rcu()
+        fr = 0.25 / Math.Log10(0.0001 / (3.7 * d) + 5.74 / (q / (0.7854 * d) / 0.000001) ^ 0.9) ^ 2
+        Assert.Equal(fr * 1280 / d * (q / (0.7854 * d ^ 2)) ^ 2 / 19.62, perd(1), 3)
+    End Sub
+
+    <Fact>
+    Public Sub BombaFijaElNaporYTurbinaRecibeSusValoresNominales()
+        Dim f As Form1 = Principal()
+        Dim f9 As New DranoNix.Form9
+        tnudo(1) = 13
+        f9.CambiarTipoDeNodo(1, 0, 13)
+        tnudo(9) = 25
+        f9.CambiarTipoDeNodo(9, 0, 25)
+        f9.Dispose()
+        ' One pump, curve H = 60 - 100 Q² (Q in m3/s) through three points, sump level 20 m.
+        Dim j As Integer = ijoe(1)
+        ee(j + 1) = 1
+        ee(j + 4) = 3
+        ee(j + 5) = 0 : ee(j + 6) = 200 : ee(j + 7) = 400
+        ee(j + 15) = 60 : ee(j + 16) = 56 : ee(j + 17) = 44
+        ee(j + 37) = 20
+        ' Two turbines, tail water at 10 m.
+        j = ijoe(9)
+        ee(j + 1) = 2
+        ee(j + 11) = 10
+        cu()
+        calpre1()
+        rcu()
+        Assert.Equal(20 + 60 - 100 * 0.28026 ^ 2, hn(1), 2)
+        Assert.Equal(hn(9) - 10, ee(j + 13), 3)
+        Assert.Equal(280.26 / 2, ee(j + 14), 2)
+        ' Neither node may be blamed for its flow; the heads are absolute.
+        Dim flag As Short
+        Assert.Empty(Responder(Sub() DErrorCH(0, flag)))
+    End Sub
+
+    <Fact>
     Public Sub ModeliraneSeDetieneConNe()
         Dim f As Form1 = Principal()
         Assert.Single(Responder(Sub() f.MenuItem14.PerformClick(), DialogResult.No))
