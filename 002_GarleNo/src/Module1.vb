@@ -100,11 +100,11 @@ Partial Module Module1
     End Function
 
     ''' <summary>
-    ''' Initial head of each node from the last calpre1 (CalcularHo hands it out), the head mismatch
-    ''' of each pipe and how each node got its head: 0 not yet, 1 from a node that fixes one, 3 the
-    ''' start node of a part where no node fixes the head, 2 carried from there.
+    ''' The head mismatch of each pipe from the last calpre1 and how each node got its head: 0 not
+    ''' yet, 1 from a node that fixes one, 3 the start node of a part where no node fixes the head,
+    ''' 2 carried from there.
     ''' </summary>
-    Private hIni(2), difH(2) As Single
+    Private difH(2) As Single
     Private origen(2) As Integer
 
     ''' <summary>
@@ -189,7 +189,6 @@ Partial Module Module1
                     ee(j + 14) = qn(i) / ee(j + 1)
             End Select
         Next i
-        hIni = hn.Clone()
     End Sub
 
     Private Function Lleva(ByVal k As Integer) As Boolean
@@ -262,13 +261,13 @@ Partial Module Module1
     End Sub
 
     ''' <summary>
-    ''' Fills h(1..nn) with the initial head of each node as the last calpre1 left it (heads are in
-    ''' metres in either unit state).
+    ''' Fills h(1..nn) with the initial head of each node as the last calpre1 left it in hn (heads
+    ''' are in metres in either unit state).
     ''' </summary>
     Public Sub CalcularHo(ByVal nn As Integer, ByVal nt As Integer, ByVal h() As Single)
         Dim i As Integer
         For i = 1 To nn
-            h(i) = hIni(i)
+            h(i) = hn(i)
         Next i
     End Sub
 
