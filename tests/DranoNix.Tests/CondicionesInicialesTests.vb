@@ -2,15 +2,8 @@
 Public Class CondicionesInicialesTests
     Implements IDisposable
 
-    ' Form1_Load fills rmax and rmin up to 40 before it shrinks them, so a second Form1 in the
-    ' same run needs them at their declared size again.
-    Public Sub New()
-        ReDim rmax(40), rmin(40)
-    End Sub
-
     Public Sub Dispose() Implements IDisposable.Dispose
         Cerrar()
-        ReDim rmax(40), rmin(40)
     End Sub
 
     ''' <summary>
