@@ -271,6 +271,8 @@ Public Class Form1
         ' Names are padded to eight characters. Reports trim them with LTrim and RTrim where they
         ' are joined into running text.
         tramo = {"", "1       ", "2       ", "3       ", "4       ", "5       ", "6       ", "7       ", "8       "}
+        ' Node names in the same style; the ReDim above left them Nothing.
+        nudo = {"", "1       ", "2       ", "3       ", "4       ", "5       ", "6       ", "7       ", "8       ", "9       "}
 
         ReDim TTRAMO(ctramo), zca(ctramo), za(ctramo, 10), mza(ctramo, 10)
 

@@ -260,7 +260,7 @@ Friend Class Form7
                         ile = ile + 1
                     Next cuenta1
                 Else
-                    For cuenta1 = puntos(Math.Abs(ktram)) To 2 Step -1
+                    For cuenta1 = puntos(Math.Abs(ktram)) - 1 To 1 Step -1
                         PEnergL(ile) = posx
                         PPiezoL(ile) = z(i + cuenta1)
                         If PPiezoL(ile) < pmin Then pmin = PPiezoL(ile)

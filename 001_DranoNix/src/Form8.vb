@@ -277,9 +277,9 @@ Public Class Form8
                             c2 = 0
                             tota = 0
                         End If
-                        ' Only segment number 1 starts at point 1. Every other segment starts at
-                        ' point 2, so its point 1 is not listed.
-                        If itr = 1 Then
+                        ' Only the first entry of the route lists its first point. Every later one
+                        ' skips the point it shares with the entry before.
+                        If itr = Module1.lista.First.Value Then
                             isgodn = 1
                         Else
                             isgodn = 2
@@ -309,12 +309,12 @@ Public Class Form8
                                 kk += 1
                             Next
                         Else
-                            For i = Module1.puntos(Math.Abs(itr)) To isgodn Step -1
+                            For i = Module1.puntos(Math.Abs(itr)) + 1 - isgodn To 1 Step -1
                                 aRow = myDataTable.NewRow()
                                 aRow("№") = kk + 1
                                 aRow("Метраж") = c1.ToString("N") 'si bilo F 
                                 aRow("Кота") = Module1.z(ii + i).ToString("N") 'si bilo F 
-                                aRow("Hо (м)") = (ho(j) - tota * (i - 1) - Module1.z(ii + i)).ToString("N") 'si bilo F 
+                                aRow("Hо (м)") = (ho(sgodn) - tota * (i - 1) - Module1.z(ii + i)).ToString("N") 'si bilo F 
                                 aRow("H макс. (м)") = (Module1.hmax(ii + i) - Module1.z(ii + i)).ToString("N") 'si bilo F 
                                 aRow("H мин. (м)") = (Module1.hmin(ii + i) - Module1.z(ii + i)).ToString("N") 'si bilo F 
                                 aRow("Обем на разкъсване (м3)") = Module1.vmax(ii + i).ToString("N")
@@ -500,8 +500,8 @@ Public Class Form8
                     c1 = 0
                     kk = 0
                     For Each itr As Integer In Module1.lista
-                        ' As in case 2, only segment number 1 keeps its point 1 in the listing.
-                        If itr = 1 Then
+                        ' As in case 2, only the first entry of the route keeps its point 1.
+                        If itr = Module1.lista.First.Value Then
                             isgodn = 1
                         Else
                             isgodn = 2
@@ -547,12 +547,12 @@ Public Class Form8
                                 c2 = 0
                                 tota = 0
                             End If
-                            For i = Module1.puntos(-itr) To isgodn Step -1
+                            For i = Module1.puntos(-itr) + 1 - isgodn To 1 Step -1
                                 aRow = myDataTable.NewRow()
                                 aRow("№") = kk + 1
                                 aRow("Метраж") = c1.ToString("N") 'si bilo F 
                                 aRow("Кота") = Module1.z(ii + i).ToString("N") 'si bilo F 
-                                aRow("Hо (м)") = (ho(j) - tota * (i - 1) - Module1.z(ii + i)).ToString("N") 'si bilo F 
+                                aRow("Hо (м)") = (ho(sgodn) + tota * (i - 1) - Module1.z(ii + i)).ToString("N") 'si bilo F 
                                 aRow("H момент. (м)") = (Module1.h(ii + i) - Module1.z(ii + i)).ToString("N") 'si bilo F 
                                 aRow("H макс. (м)") = (Module1.hmax(ii + i) - Module1.z(ii + i)).ToString("N") 'si bilo F 
                                 aRow("H мин. (м)") = (Module1.hmin(ii + i) - Module1.z(ii + i)).ToString("N") 'si bilo F 

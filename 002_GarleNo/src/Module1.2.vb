@@ -51,6 +51,15 @@ Module Module1
     Public revoluc(32767, 14) As Single
     Public lista As New LinkedList(Of Integer)
     Public CurvasWHT As New List(Of Double(,))
+    ''' <summary>
+    ''' Duration to model (s), set in Form5; 0 until then (Form5.Predeterminar gives the default).
+    ''' </summary>
+    Public tfinal As Single
+    ''' <summary>
+    ''' Live view of the run, set in Form5: the caso of Form7, 3 (head line along tramoF3 or the
+    ''' route) or 4 (H(t) at the nimpi nodes).
+    ''' </summary>
+    Public vista As Integer
 
     ''' <summary>
     ''' Resizes nudos to rows 0 to NuevaD and keeps the leading rows. Array.Copy treats a
