@@ -18,10 +18,10 @@ Public Class Form6
     ''' </summary>
     Dim q1(), q2(), vc(), nh(), nq1(), nq2() As Single
     ''' <summary>
-    ''' Per node: head, flow leaving the network there (m3/s), relative speed of a machine (0 where
-    ''' there is none), cavity volume (m3) and the external flow of the initial state.
+    ''' Per node: head, flow leaving the network there (m3/s, as qn) and relative speed of a machine
+    ''' (0 where there is none), cavity volume (m3).
     ''' </summary>
-    Dim hnodo(), qnodo(), revn(), vcn(), qext0() As Single
+    Dim hnodo(), qnodo(), revn(), vcn() As Single
     ''' <summary>
     ''' Pipe ends at the nodes: those of node i are fi(i) to fi(i + 1) - 1 of fk (pipe) and fs (+1
     ''' the pipe leaves the node, -1 it arrives).
@@ -104,7 +104,7 @@ Public Class Form6
         np = ijo(ctramo + 1)
         ReDim h(np), z(np), hmax(np), hmin(np), vmax(np), qvmax(np)
         ReDim q1(np), q2(np), vc(np), nh(np), nq1(np), nq2(np)
-        ReDim hnodo(cnudo), qnodo(cnudo), revn(cnudo), vcn(cnudo), qext0(cnudo), vmaxn(cnudo), qvmaxn(cnudo)
+        ReDim hnodo(cnudo), qnodo(cnudo), revn(cnudo), vcn(cnudo), vmaxn(cnudo), qvmaxn(cnudo)
         ReDim fi(cnudo + 1), fk(2 * ctramo), fs(2 * ctramo)
 
         For k = 1 To ctramo
@@ -142,8 +142,9 @@ Public Class Form6
             bt(k) = acor(k) / (g * ar)
             Select Case formula
                 Case "H"
-                    mt(k) = 1.852
-                    rt(k) = 10.67 * dx / (cc(indice(k)) ^ 1.852 * d ^ 4.87)
+                    ' Q = K dH^0.54 with calpre1's K for the length dx.
+                    mt(k) = 1 / 0.54
+                    rt(k) = dx / (0.0000035834 * cc(indice(k)) * (d * 1000) ^ 2.63 / 1000) ^ mt(k)
                 Case "M"
                     mt(k) = 2
                     rt(k) = cc(indice(k)) ^ 2 * dx / (ar * ar * (d / 4) ^ (4 / 3))
@@ -157,7 +158,7 @@ Public Class Form6
             End Select
         Next
 
-        ' Pipe ends by node, and the external flow of the initial state (leaving the network).
+        ' Pipe ends by node.
         m = 0
         For i = 1 To cnudo
             fi(i) = m
@@ -166,17 +167,15 @@ Public Class Form6
                     fk(m) = k
                     fs(m) = 1
                     m = m + 1
-                    qext0(i) = qext0(i) - qo(k)
                 End If
                 If nudos(k, 2) = i Then
                     fk(m) = k
                     fs(m) = -1
                     m = m + 1
-                    qext0(i) = qext0(i) + qo(k)
                 End If
             Next
             hnodo(i) = hn(i)
-            qnodo(i) = qext0(i)
+            qnodo(i) = qn(i)
         Next
         fi(cnudo + 1) = m
         ReDim ek(m), ep(m), es(m), ec(m), eb(m), eh(m)
@@ -426,12 +425,14 @@ Public Class Form6
     Private Function CondicionNudo(ByVal i As Integer, ByRef hp As Single, ByRef qx As Single) As Boolean
         Select Case tnudo(i)
             Case 0
-                ' Junction, or an end, holding its external flow of the initial state.
-                NudoCaudal(qext0(i), hp, qx)
+                ' Junction, or an end, holding its external flow qn of the initial state.
+                NudoCaudal(qn(i), hp, qx)
             Case 34
                 NudoCaudal(ee(ijoe(i) + 1), hp, qx)
             Case 7
                 NudoNivel(ee(ijoe(i) + 1), hp, qx)
+            Case 8, 9, 35, 40
+                NudoOrificio(i, hp, qx)
             Case Else
                 Return False
         End Select
@@ -455,5 +456,81 @@ Public Class Form6
         qx = sc - hp * sb
         Igualar(hp)
     End Sub
+
+    ''' <summary>
+    ''' Types 8, 9, 35 and 40: outflow cd·√(hp - zn) to the air through an orifice; cd from the
+    ''' nominal pressure head ee(j+5) and flow ee(j+6) (calpre1 sets them to the initial state),
+    ''' through a valve for 9 (type ee(j+1), diameter ee(j+2) mm, opening by Form14's table) and 40
+    ''' (opening from 0 at ee(j+3) s to full at ee(j+4) s, expected flow ee(j+7) l/s, which cu leaves
+    ''' as it is, at pressure ee(j+8) m). Type 35 passes at most ee(j+6).
+    ''' </summary>
+    Private Sub NudoOrificio(ByVal i As Integer, ByRef hp As Single, ByRef qx As Single)
+        Dim j As Integer = ijoe(i)
+        Dim cd, x, y As Single
+
+        Select Case tnudo(i)
+            Case 9
+                cd = Valvula(ee(j + 1), ee(j + 2), Apertura(j), ee(j + 6) / Math.Sqrt(ee(j + 5)))
+            Case 40
+                If t >= ee(j + 4) Then
+                    x = 1
+                ElseIf t > ee(j + 3) Then
+                    x = (t - ee(j + 3)) / (ee(j + 4) - ee(j + 3))
+                End If
+                cd = Valvula(ee(j + 1), ee(j + 2), x, ee(j + 7) / 1000 / Math.Sqrt(ee(j + 8)))
+            Case Else
+                cd = ee(j + 6) / Math.Sqrt(ee(j + 5))
+        End Select
+        ' With y = √(hp - zn): sb y² + cd y - (sc - zn sb) = 0.
+        x = sc - zn(i) * sb
+        If cd > 0 And x > 0 Then
+            y = (-cd + Math.Sqrt(cd * cd + 4 * sb * x)) / (2 * sb)
+            qx = cd * y
+            hp = zn(i) + y * y
+        Else
+            qx = 0
+            hp = sc / sb
+        End If
+        If tnudo(i) = 35 And qx > ee(j + 6) Then
+            qx = ee(j + 6)
+            hp = (sc - qx) / sb
+        End If
+        Igualar(hp)
+    End Sub
+
+    ''' <summary>
+    ''' Opening (0..1) of a type 9 valve at t from its table (ee(j+3) rows of time ee(j+6+2p) and
+    ''' opening % ee(j+7+2p)), straight between rows, held before the first and after the last; open
+    ''' without a table.
+    ''' </summary>
+    Private Function Apertura(ByVal j As Integer) As Single
+        Dim p As Integer
+        If ee(j + 3) < 1 Then Return 1
+        If t <= ee(j + 8) Then Return ee(j + 9) / 100
+        For p = 2 To CInt(ee(j + 3))
+            If t <= ee(j + 6 + 2 * p) Then
+                Return (ee(j + 5 + 2 * p) + (ee(j + 7 + 2 * p) - ee(j + 5 + 2 * p)) * (t - ee(j + 4 + 2 * p)) / (ee(j + 6 + 2 * p) - ee(j + 4 + 2 * p))) / 100
+            End If
+        Next
+        Return ee(j + 7 + 2 * ee(j + 3)) / 100
+    End Function
+
+    ''' <summary>
+    ''' Discharge coefficient of an orifice cd behind a valve of type tipo and diameter dmm (mm) at
+    ''' opening tau: the valve adds its loss above the open state, K(tau) - K(1), by kvalv with the
+    ''' conductance 1/√K straight between the 10 % rows (0 when closed).
+    ''' </summary>
+    Private Function Valvula(ByVal tipo As Integer, ByVal dmm As Single, ByVal tau As Single, ByVal cd As Single) As Single
+        Dim m As Integer
+        Dim c0, kv, av As Single
+        If tau <= 0 Then Return 0
+        If tau >= 1 Then Return cd
+        m = Int(tau * 10)
+        If m > 0 Then c0 = 1 / Math.Sqrt(kvalv(tipo, m))
+        kv = c0 + (1 / Math.Sqrt(kvalv(tipo, m + 1)) - c0) * (tau * 10 - m)
+        kv = 1 / (kv * kv) - kvalv(tipo, 10)
+        av = Math.PI * (dmm / 1000) ^ 2 / 4
+        Return 1 / Math.Sqrt(1 / (cd * cd) + kv / (2 * g * av * av))
+    End Function
 
 End Class
