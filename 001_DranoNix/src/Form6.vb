@@ -72,6 +72,8 @@ Public Class Form6
         Dim k, i, p, n, m, np, cman, col As Integer
         Dim lamaxt, dx, x, x0, z0, x1, z1, d, ar, f, re As Single
 
+        ' The results of an earlier run are cleared below: Резултати stays locked until this run.
+        t = 0
         Form5.Predeterminar()
         ' Discretisation as Form2 does it, when the user has not opened Form2.
         If dt <= 0 Then
@@ -196,7 +198,6 @@ Public Class Form6
             hmax(i) = h(i)
             hmin(i) = h(i)
         Next
-        t = 0
         itg = 0
         terminar = False
         Guardar(0)

@@ -180,10 +180,33 @@ Public Class ModeladoTests
     End Sub
 
     <Fact>
+    Public Sub OrificioSeQuedaYRegulacionLimitaElDebito()
+        Dim f As Form1 = Preset(2)
+        Dim j As Integer
+        tnudo(1) = 7
+        ee(ijoe(1) + 1) = 100
+        Dim f9 As New Form9
+        f9.CambiarTipoDeNodo(9, 0, 8)
+        tnudo(9) = 8
+        nimpi(2) = 9
+        Modelar(f)
+        Assert.Equal(0.28026, qnt(itg, 2), 4)
+        Assert.Equal(hn(9), grafico(itg, 2), 2)
+
+        tnudo(9) = 35
+        j = ijoe(9)
+        ee(j + 5) = 50
+        ee(j + 6) = 200
+        Modelar(f)
+        Assert.Equal(0.2, qnt(itg, 2), 4)
+        Assert.True(grafico(itg, 2) > hn(9))
+    End Sub
+
+    <Fact>
     Public Sub TipoSinModeloSeRechaza()
         Dim f As Form1 = Preset(1)
+        t = 1
         tnudo(5) = 5
-        t = 0
         Dim textos As List(Of String) = Modelar(f)
         Assert.Contains("още не се моделира", textos.Last())
         Assert.Equal(0.0F, t)
