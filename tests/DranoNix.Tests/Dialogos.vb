@@ -37,6 +37,7 @@ Module Dialogos
         ReDim rmax(40), rmin(40)
         t = 0
         cstra = 0
+        dt = 0
         lista.Clear()
         Dim f As New Form1()
         f.WindowState = FormWindowState.Normal

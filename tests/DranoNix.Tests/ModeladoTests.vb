@@ -1,16 +1,8 @@
 Public Class ModeladoTests
     Implements IDisposable
 
-    ' Form1_Load fills rmax/rmin 1..40 before it shrinks them to five entries, so a second Form1 in
-    ' one process fails to load unless they are grown back (left for the owner of Form1_Load).
-    Public Sub New()
-        ReDim rmax(40), rmin(40)
-    End Sub
-
     Public Sub Dispose() Implements IDisposable.Dispose
         Cerrar()
-        ReDim rmax(40), rmin(40)
-        lista.Clear()
         tfinal = 0
         vista = 0
         dt = 0
