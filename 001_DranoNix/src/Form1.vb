@@ -486,7 +486,8 @@ Public Class Form1
         CalcularHo(cnudo, ctramo, h1)
         rcu()
 
-        Dim i, j, iej, ini, lin, nup As Integer
+        Dim i, j, iej, ini, lin, nup, k, p As Integer
+        Dim ruta As New List(Of Integer)
 
         Form10.TextBox1.Text += Newline & ""
         Form10.TextBox1.Text += Newline & ""
@@ -502,6 +503,7 @@ Public Class Form1
             nup = NTramo
             nudoi = nudos(NTramo, 1)
             nudof = nudos(NTramo, 2)
+            ruta.Add(NTramo)
             GoTo titulo
         Else
             lin = 0
@@ -516,10 +518,11 @@ Public Class Form1
 
             ini = lista.First.Value
             nup = lista.Last.Value
+            ruta.AddRange(lista)
 
-            Form10.TextBox1.Text += Newline & "Резултати за последователност участъци от " & RTrim(LTrim(tramo(ini))) _
-                                 & " до " & RTrim(LTrim(tramo(nup))) & " (от възел " _
-                          & RTrim(LTrim(nudo(nudos(ini, 1)))) & " до възел " & RTrim(LTrim(nudo(nudos(nup, 2)))) & ")"
+            Form10.TextBox1.Text += Newline & "Резултати за последователност участъци от " & RTrim(LTrim(tramo(Math.Abs(ini)))) _
+                                 & " до " & RTrim(LTrim(tramo(Math.Abs(nup)))) & " (от възел " _
+                          & RTrim(LTrim(nudo(nudos(Math.Abs(ini), If(ini > 0, 1, 2))))) & " до възел " & RTrim(LTrim(nudo(nudos(Math.Abs(nup), If(nup > 0, 2, 1))))) & ")"
         End If
 
 
@@ -530,13 +533,13 @@ titulo: '------------------------------------------
 
         metraje = 0
 
-        ' These loops visit every pipe number from ini to nup, so the selection in lista must be a
-        ' run of consecutive pipe numbers in ascending order. Pipes in between are taken from the
-        ' range, not read from the list.
-        For iej = ini To nup
+        ' These loops follow the route: NTramo alone, or the entries of lista in order. A negative
+        ' entry runs its pipe from its end node, so its points are taken in reverse.
+        For Each k In ruta
+            iej = Math.Abs(k)
 
-            nudoi = nudos(iej, 1)
-            nudof = nudos(iej, 2)
+            nudoi = nudos(iej, If(k > 0, 1, 2))
+            nudof = nudos(iej, If(k > 0, 2, 1))
 
             ' A single-point pipe has no interval, so step and slope are set to zero rather than
             ' dividing by zero.
@@ -556,24 +559,26 @@ titulo: '------------------------------------------
             ' Consecutive pipes share the joining point, so every pipe but the last skips its
             ' final point to avoid printing it twice. Example: pipes of 5 and 4 points give 4 + 4
             ' = 8 rows.
-            If iej = nup Then
+            If k = nup Then
                 its = puntos(iej)
             Else
                 its = puntos(iej) - 1
             End If
 
-            ' Point i of pipe iej is element ijo(iej) + i of Z, hmax, hmin, vmax and qvmax.
+            ' Point i of pipe iej is element ijo(iej) + i of Z, hmax, hmin, vmax and qvmax (p, counted
+            ' from the pipe's end node on a negative entry).
             j = ijo(iej)
 
             For i = 1 To its
+                p = If(k > 0, j + i, j + puntos(iej) + 1 - i)
 
                 ' PadLeft(7) only pads. A formatted value longer than 7 characters widens its
                 ' column and shifts the rest of the row.
                 Form10.TextBox1.Text += Newline & Format(metraje, "######0").PadLeft(7) & Space(2) & _
-                      Format(Z(j + i), "###0.00").PadLeft(7) & Space(2) & _
+                      Format(Z(p), "###0.00").PadLeft(7) & Space(2) & _
                       Format(h1(nudoi) - presopt * (i - 1), "###0.00").PadLeft(7) & Space(3) & _
-                      Format(hmax(j + i), "###0.00").PadLeft(7) & Space(4) & _
-                      Format(hmin(j + i), "###0.00").PadLeft(7)
+                      Format(hmax(p), "###0.00").PadLeft(7) & Space(4) & _
+                      Format(hmin(p), "###0.00").PadLeft(7)
 
 
                 ' Chainage is not reset per pipe, so it runs on from the start of the first pipe.
@@ -596,10 +601,11 @@ titulo: '------------------------------------------
 
         metraje = 0
 
-        For iej = ini To nup
+        For Each k In ruta
+            iej = Math.Abs(k)
 
-            nudoi = nudos(iej, 1)
-            nudof = nudos(iej, 2)
+            nudoi = nudos(iej, If(k > 0, 1, 2))
+            nudof = nudos(iej, If(k > 0, 2, 1))
 
             If puntos(iej) = 1 Then
                 acumlong = 0
@@ -610,7 +616,7 @@ titulo: '------------------------------------------
                 presopt = (h1(nudoi) - h1(nudof)) / (puntos(iej) - 1)
             End If
 
-            If iej = nup Then
+            If k = nup Then
                 its = puntos(iej)
             Else
                 its = puntos(iej) - 1
@@ -619,13 +625,14 @@ titulo: '------------------------------------------
             j = ijo(iej)
 
             For i = 1 To its
+                p = If(k > 0, j + i, j + puntos(iej) + 1 - i)
                 Form10.TextBox1.Text += Newline & Format(metraje, "######0").PadLeft(7) & Space(2) & _
-                                              Format(Z(j + i), "###0.00").PadLeft(7) & Space(2) & _
-                                              Format(h1(nudoi) - presopt * (i - 1) - Z(j + i), "###0.00").PadLeft(7) & Space(2) & _
-                                              Format(hmax(j + i) - Z(j + i), "###0.00").PadLeft(7) & Space(2) & _
-                                              Format(hmin(j + i) - Z(j + i), "###0.00").PadLeft(7) & Space(4) & _
-                                              Format(vmax(j + i), "###0.00").PadLeft(7) & Space(7) & _
-                                              Format(qvmax(j + i), "###0.00").PadLeft(7)
+                                              Format(Z(p), "###0.00").PadLeft(7) & Space(2) & _
+                                              Format(h1(nudoi) - presopt * (i - 1) - Z(p), "###0.00").PadLeft(7) & Space(2) & _
+                                              Format(hmax(p) - Z(p), "###0.00").PadLeft(7) & Space(2) & _
+                                              Format(hmin(p) - Z(p), "###0.00").PadLeft(7) & Space(4) & _
+                                              Format(vmax(p), "###0.00").PadLeft(7) & Space(7) & _
+                                              Format(qvmax(p), "###0.00").PadLeft(7)
 
 
                 metraje = metraje + acumlong

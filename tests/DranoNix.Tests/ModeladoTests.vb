@@ -137,11 +137,12 @@ Public Class ModeladoTests
         Assert.Equal(CSng(Format(hn(3) - z(ijo(2) + puntos(2)), "N")), filas(0)("Hо (м)"))
         Assert.Equal(CSng(Format(hn(1) - z(ijo(1) + 1), "N")), filas(n - 1)("Hо (м)"))
 
-        lista.Clear()
-        lista.AddLast(1)
-        lista.AddLast(2)
+        ' The report follows the reversed route from node 3, its chainage starting there.
         Responder(Sub() f.MenuItem28.PerformClick())
         Dim informe As String = Application.OpenForms.OfType(Of Form10)().Single().TextBox1.Text
+        Assert.Contains("участъци от 2 до 1 (от възел 3 до възел 1)", informe)
+        Assert.Contains(Environment.NewLine & "      0     0.00  " & Format(hn(3), "###0.00").PadLeft(7), informe)
+        Assert.Contains(Format(longi(1) + longi(2), "######0").PadLeft(7) & "     0.00  " & Format(hn(1), "###0.00").PadLeft(7), informe)
         Assert.Contains("Обем на разк.", informe)
         Assert.Contains("РЕЗУЛТАТИ ЗА ВЪЗЛИТЕ", informe)
     End Sub
