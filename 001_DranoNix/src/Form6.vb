@@ -432,6 +432,9 @@ Public Class Form6
                 NudoCaudal(ee(ijoe(i) + 1), hp, qx)
             Case 7
                 NudoNivel(ee(ijoe(i) + 1), hp, qx)
+            Case 13 To 16, 32, 48
+                ' Pumps: Form6.Bombas.vb.
+                NudoBomba(i, hp, qx)
             Case Else
                 Return False
         End Select

@@ -126,7 +126,8 @@ Partial Module Module1
             perd(k) = PerdidaTramo(k)
         Next k
         ' Nodes that fix the head: type 7 its water level, a pump its sump level plus the head of
-        ' one pump at its share of the flow, from the curve fitted as in checkbom.
+        ' one pump at its share of the flow, from the curve fitted as in checkbom, less the local
+        ' losses, ee(j + 35) at the flow ee(j + 36) of the station.
         For i = 1 To cnudo
             j = ijoe(i)
             Select Case tnudo(i)
@@ -140,7 +141,7 @@ Partial Module Module1
                     Next k
                     parabola(zq, zh, P1, P2, P3, CInt(ee(j + 4)))
                     q = -qn(i) / ee(j + 1)
-                    hn(i) = ee(j + 37) + P1 + P2 * q + P3 * q ^ 2
+                    hn(i) = ee(j + 37) + P1 + P2 * q + P3 * q ^ 2 - ee(j + 35) * (qn(i) / ee(j + 36)) ^ 2
                     origen(i) = 1
             End Select
         Next i
