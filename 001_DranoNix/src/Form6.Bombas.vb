@@ -187,7 +187,7 @@ Partial Public Class Form6
         Select Case tnudo(i)
             Case 15
                 ' Back through the bypass: one velocity head of its flow.
-                If Q < 0 Then perdida = perdida + Q * Q / (2 * g * (Math.PI * ee(j + 38) ^ 2 / 4) ^ 2)
+                If Q < 0 Then perdida = perdida + Q * Math.Abs(Q) / (2 * g * (Math.PI * ee(j + 38) ^ 2 / 4) ^ 2)
             Case 16, 48
                 ' What the valve loses beyond its loss when fully open, which the local losses hold.
                 perdida = perdida + (KValvula(i, Apertura(i)) - KValvula(i, 100)) * Q * Math.Abs(Q) / (2 * g * (Math.PI * ee(j + 38) ^ 2 / 4) ^ 2)
