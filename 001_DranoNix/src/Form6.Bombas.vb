@@ -44,6 +44,7 @@ Partial Public Class Form6
     Private Sub NudoBomba(ByVal i As Integer, ByRef hp As Single, ByRef qx As Single)
         Dim e As Integer
         Dim cs, bs, cd, bd, a0, b0, Q As Double
+        Dim interna As Boolean = (tnudo(i) = 32 Or tnudo(i) = 48)
 
         If inicio Then
             IniciarBomba(i)
@@ -51,12 +52,13 @@ Partial Public Class Form6
             Igualar(hp)
             Exit Sub
         End If
-        If tnudo(i) = 32 Or tnudo(i) = 48 Then
+        If interna Then
             Lado(-1, cs, bs)
+            Lado(1, cd, bd)
         Else
             cs = ee(ijoe(i) + 37)
+            Lado(0, cd, bd)
         End If
-        Lado(If(tnudo(i) = 32 Or tnudo(i) = 48, 1, 0), cd, bd)
         Select Case tnudo(i)
             Case 13, 17, 19, 23
                 Q = CaudalBomba(i, cs, bs, cd, bd)
@@ -72,9 +74,9 @@ Partial Public Class Form6
         revn(i) = alfaB(i)
         hp = cd + bd * Q
         For e = 1 To ne
-            If es(e) = -1 And (tnudo(i) = 32 Or tnudo(i) = 48) Then eh(e) = cs - bs * Q Else eh(e) = hp
+            If interna And es(e) = -1 Then eh(e) = cs - bs * Q Else eh(e) = hp
         Next
-        If tnudo(i) = 32 Or tnudo(i) = 48 Then qx = 0 Else qx = -Q
+        If interna Then qx = 0 Else qx = -Q
     End Sub
 
     ''' <summary>
