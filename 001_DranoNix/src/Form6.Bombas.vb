@@ -141,7 +141,7 @@ Partial Public Class Form6
         End If
         qRB(i) = qB(i) / ee(j + 1)
         hRB(i) = P1 + P2 * qRB(i) + P3 * qRB(i) ^ 2
-        kpB(i) = ee(j + 35) / ee(j + 36) ^ 2
+        If ee(j + 36) > 0 Then kpB(i) = ee(j + 35) / ee(j + 36) ^ 2
         ' I = GD2 / 4; cu leaves GD2 divided by 1000.
         wR = Math.PI * ee(j + 2) / 30
         kB(i) = g * 1000 * qRB(i) * hRB(i) / ((E1 + E2 * qRB(i) + E3 * qRB(i) ^ 2) * wR ^ 2 * 250 * ee(j + 3))

@@ -141,7 +141,8 @@ Partial Module Module1
                     Next k
                     parabola(zq, zh, P1, P2, P3, CInt(ee(j + 4)))
                     q = -qn(i) / ee(j + 1)
-                    hn(i) = ee(j + 37) + P1 + P2 * q + P3 * q ^ 2 - ee(j + 35) * (qn(i) / ee(j + 36)) ^ 2
+                    hn(i) = ee(j + 37) + P1 + P2 * q + P3 * q ^ 2
+                    If ee(j + 36) > 0 Then hn(i) = hn(i) - ee(j + 35) * (qn(i) / ee(j + 36)) ^ 2
                     origen(i) = 1
             End Select
         Next i
