@@ -97,7 +97,7 @@ Partial Public Class Form6
     End Sub
 
     ''' <summary>
-    ''' Sets node i's pump up from ee (in SI after cu) at the initial flow: -qext0 from a sump, for 32
+    ''' Sets node i's pump up from ee (in SI after cu) at the initial flow: -qn (calpre1) from a sump, for 32
     ''' and 48 the flow of the pipes that leave the node.
     ''' </summary>
     Private Sub IniciarBomba(ByVal i As Integer)
@@ -137,7 +137,7 @@ Partial Public Class Form6
                 If fs(k) = 1 Then qB(i) = qB(i) + qo(fk(k))
             Next k
         Else
-            qB(i) = -qext0(i)
+            qB(i) = -qn(i)
         End If
         qRB(i) = qB(i) / ee(j + 1)
         hRB(i) = P1 + P2 * qRB(i) + P3 * qRB(i) ^ 2
@@ -169,7 +169,7 @@ Partial Public Class Form6
                     Return 0
                 End If
             Case 16, 48
-                If Apertura(i) <= 0 Then Return 0
+                If AperturaBomba(i) <= 0 Then Return 0
         End Select
         For n = 1 To 60
             m = (lo + hi) / 2
@@ -191,46 +191,31 @@ Partial Public Class Form6
                 ' Back through the bypass: one velocity head of its flow.
                 If Q < 0 Then perdida = perdida + Q * Math.Abs(Q) / (2 * g * (Math.PI * ee(j + 38) ^ 2 / 4) ^ 2)
             Case 16, 48
-                ' What the valve loses beyond its loss when fully open, which the local losses hold.
-                perdida = perdida + (KValvula(i, Apertura(i)) - KValvula(i, 100)) * Q * Math.Abs(Q) / (2 * g * (Math.PI * ee(j + 38) ^ 2 / 4) ^ 2)
+                ' What the valve (type ee(j + 39), 1 for the first of tvalvula) loses beyond its loss
+                ' when fully open, which the local losses hold: Valvula with no orifice after it.
+                perdida = perdida + Q * Math.Abs(Q) / Valvula(Math.Max(0, ee(j + 39) - 1), 1000 * ee(j + 38), AperturaBomba(i), Single.PositiveInfinity) ^ 2
         End Select
         Return cs - bs * Q + Bomba(i, Q) - perdida - cd - bd * Q
     End Function
 
     ''' <summary>
-    ''' Opening (%) of the valve of 16 or 48 at t, by straight lines in its closure table (count
-    ''' ee(j + 40), pairs of time and opening from ee(j + 56)); before the first time and after the
+    ''' Opening (0..1) of the valve of 16 or 48 at t, by straight lines in its closure table (count
+    ''' ee(j + 40), pairs of time and opening % from ee(j + 56)); before the first time and after the
     ''' last the nearest value holds, and with no table the valve stays open.
     ''' </summary>
-    Private Function Apertura(ByVal i As Integer) As Double
+    Private Function AperturaBomba(ByVal i As Integer) As Double
         Dim j As Integer = ijoe(i)
         Dim m As Integer
         Dim n As Integer = CInt(ee(j + 40))
 
-        If n = 0 Then Return 100
-        If t <= ee(j + 56) Then Return ee(j + 57)
+        If n = 0 Then Return 1
+        If t <= ee(j + 56) Then Return ee(j + 57) / 100
         For m = 1 To n - 1
             If t <= ee(j + 56 + 2 * m) Then
-                Return ee(j + 55 + 2 * m) + (ee(j + 57 + 2 * m) - ee(j + 55 + 2 * m)) * (t - ee(j + 54 + 2 * m)) / (ee(j + 56 + 2 * m) - ee(j + 54 + 2 * m))
+                Return (ee(j + 55 + 2 * m) + (ee(j + 57 + 2 * m) - ee(j + 55 + 2 * m)) * (t - ee(j + 54 + 2 * m)) / (ee(j + 56 + 2 * m) - ee(j + 54 + 2 * m))) / 100
             End If
         Next m
-        Return ee(j + 55 + 2 * n)
-    End Function
-
-    ''' <summary>
-    ''' Loss coefficient of the valve of node i (type ee(j + 39), 1 for the first of tvalvula) at
-    ''' opening ap (%), from kvalv, taking 1/√K (the relative flow area) by straight lines between
-    ''' its rows, 0 when closed.
-    ''' </summary>
-    Private Function KValvula(ByVal i As Integer, ByVal ap As Double) As Double
-        Dim tipo As Integer = CInt(ee(ijoe(i) + 39)) - 1
-        Dim m As Integer = Math.Min(9, CInt(Math.Floor(ap / 10)))
-        Dim c0, c1 As Double
-
-        If tipo < 0 Or tipo > 6 Then tipo = 0
-        If m > 0 Then c0 = 1 / Math.Sqrt(kvalv(tipo, m))
-        c1 = 1 / Math.Sqrt(kvalv(tipo, m + 1))
-        Return 1 / (c0 + (c1 - c0) * (ap / 10 - m)) ^ 2
+        Return ee(j + 55 + 2 * n) / 100
     End Function
 
     ''' <summary>
