@@ -1,0 +1,298 @@
+''' <summary>
+''' Boundary conditions of the protection devices (node types 1 to 6 and 10 to 12), all in SI.
+''' Contract of every device: the pipe ends at node i give the flow into the node as
+''' sc - sb * Hp (sc = sum of C/B, sb = sum of 1/B over the ends); each H... function takes sc and
+''' sb, returns the node head Hp for the new time step and advances the device state, which is kept
+''' per node in the arrays below. Each Iniciar... routine takes its data as arguments (not from ee),
+''' so that the pump types with a device (17 to 24) can give their own slots.
+''' </summary>
+Partial Class Form6
+
+    ' Atmospheric pressure head (m of water) and air to water density ratio.
+    Private Const hatm As Double = 10.33
+    Private Const raire As Double = 0.0012
+
+    ' Device state per node: area of the vessel, tower or tank (m2), area and length of the
+    ' connection, loss coefficients (s2/m5) into and out of the device, bottom and top elevation,
+    ' water level, air volume (m3), p.V^n constant, exponent, flow into the device (m3/s), water
+    ' volume of a tank, tank shape (0 upright, 1 lying cylinder of length dlar).
+    Private darea(), dacon(), dlcon(), dkent(), dksal(), dfondo(), dtecho(), dnivel() As Double
+    Private daire(), dcte(), dexpo(), dqdis(), dvol(), dlar() As Double
+    ' Air valves: orifice coefficient ka (Hp = zn -+ ka.Qa^2), air kept or let out. Relief valves:
+    ' count, opening and full-open pressure (m), full-open flow per valve (m3/s).
+    Private dka() As Double
+    Private dretiene() As Boolean
+    Private dnum(), dp1(), dp2(), dqf() As Double
+
+    ''' <summary>
+    ''' Sizes the state arrays and reads each device node's data from ee (after CU). h0 is the
+    ''' initial head of each node.
+    ''' </summary>
+    Sub IniciarDispositivos(ByVal h0() As Single)
+        Dim i, j As Integer
+        ReDim darea(cnudo), dacon(cnudo), dlcon(cnudo), dkent(cnudo), dksal(cnudo), dfondo(cnudo)
+        ReDim dtecho(cnudo), dnivel(cnudo), daire(cnudo), dcte(cnudo), dexpo(cnudo), dqdis(cnudo)
+        ReDim dvol(cnudo), dlar(cnudo), dka(cnudo), dretiene(cnudo), dnum(cnudo), dp1(cnudo), dp2(cnudo), dqf(cnudo)
+        For i = 1 To cnudo
+            j = ijoe(i)
+            vmaxn(i) = 0
+            qvmaxn(i) = 0
+            Select Case tnudo(i)
+                Case 1
+                    IniciarCamara(i, ee(j + 18), ee(j + 1), ee(j + 2), ee(j + 36), ee(j + 3), ee(j + 4), ee(j + 23), ee(j + 5), ee(j + 6), ee(j + 8), h0(i))
+                Case 2
+                    IniciarCamara(i, 1, ee(j + 1), ee(j + 2), ee(j + 36), ee(j + 3), 0, h0(i), ee(j + 5), ee(j + 6), 0, h0(i))
+                Case 3
+                    IniciarTanque(i, ee(j + 1), ee(j + 2), ee(j + 3), ee(j + 12), 0, 0, 0)
+                Case 4
+                    IniciarTanque(i, ee(j + 1), ee(j + 2), ee(j + 3), ee(j + 3) + ee(j + 1), ee(j + 4), ee(j + 5), ee(j + 6))
+                Case 5, 6
+                    IniciarVentosa(i, ee(j + 1), ee(j + 2), tnudo(i) = 6)
+                Case 10, 11, 12
+                    IniciarAliviadora(i, ee(j + 1), ee(j + 2), ee(j + 3), ee(j + 4))
+            End Select
+        Next i
+    End Sub
+
+    ''' <summary>
+    ''' Air vessel (count n > 0, techo above nivel) or surge tower (techo = 0): diameters dv and dc
+    ''' of one vessel and its connection (m), connection length lc, bottom and top elevation, water
+    ''' level, loss coefficients of one connection, exponent of p.V^n = constant.
+    ''' </summary>
+    Sub IniciarCamara(ByVal i As Integer, ByVal n As Single, ByVal dv As Single, ByVal dc As Single, ByVal lc As Single, _
+                      ByVal fondo As Single, ByVal techo As Single, ByVal nivel As Single, ByVal kent As Single, _
+                      ByVal ksal As Single, ByVal expo As Single, ByVal h0 As Single)
+        darea(i) = n * Math.PI * dv ^ 2 / 4
+        dacon(i) = n * Math.PI * dc ^ 2 / 4
+        dlcon(i) = lc
+        ' n connections in parallel carry Q / n each.
+        dkent(i) = kent / n ^ 2
+        dksal(i) = ksal / n ^ 2
+        dfondo(i) = fondo
+        dtecho(i) = techo
+        ' A tower whose bottom stands above the node head starts empty.
+        dnivel(i) = Math.Max(nivel, fondo)
+        dexpo(i) = expo
+        dqdis(i) = 0
+        daire(i) = 0
+        If techo > nivel Then
+            ' Air at rest: its gauge head is the node head less the water level.
+            daire(i) = darea(i) * (techo - nivel)
+            dcte(i) = (h0 - nivel + hatm) * daire(i) ^ expo
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Head at the foot of the connection when the flow into the vessel or tower is q over the step
+    ''' (trapezoidal level, loss, inertia of the connection). Sets nivel and aire to the new state.
+    ''' </summary>
+    Private Function HPieCamara(ByVal i As Integer, ByVal q As Double, ByRef nivel As Double, ByRef aire As Double) As Double
+        Dim hw, k As Double
+        nivel = dnivel(i) + 0.5 * dt * (dqdis(i) + q) / darea(i)
+        hw = nivel
+        aire = 0
+        If daire(i) > 0 Then
+            aire = darea(i) * (dtecho(i) - nivel)
+            If aire <= 0 Then Return 1.0E+30
+            hw = nivel + dcte(i) / aire ^ dexpo(i) - hatm
+        End If
+        k = dkent(i)
+        If q < 0 Then k = dksal(i)
+        hw = hw + k * q * Math.Abs(q)
+        If dlcon(i) > 0 And dacon(i) > 0 Then hw = hw + dlcon(i) / (9.81 * dacon(i)) * (q - dqdis(i)) / dt
+        Return hw
+    End Function
+
+    ''' <summary>
+    ''' Node with an air vessel or surge tower. Finds the flow q into it for which the node head
+    ''' (sc - q) / sb equals the head at the foot of the connection. An empty vessel or tower gives
+    ''' no more water than it holds.
+    ''' </summary>
+    Function HCamara(ByVal i As Integer, ByVal sc As Double, ByVal sb As Double) As Double
+        Dim lo, hi, q, qmin, paso, nivel, aire As Double
+        Dim it As Integer
+        ' Flow that takes the level down to the bottom in this step.
+        qmin = 2 * darea(i) * (dfondo(i) - dnivel(i)) / dt - dqdis(i)
+        paso = Math.Abs(dqdis(i)) + 0.001
+        lo = Math.Max(dqdis(i), qmin)
+        hi = lo
+        ' The head balance sc - sb.Hp - q falls as q grows: bracket its root, then halve.
+        If sc - sb * HPieCamara(i, lo, nivel, aire) - lo < 0 Then
+            Do While lo > qmin And sc - sb * HPieCamara(i, lo, nivel, aire) - lo < 0
+                hi = lo
+                lo = Math.Max(lo - paso, qmin)
+                paso = 2 * paso
+            Loop
+            If sc - sb * HPieCamara(i, lo, nivel, aire) - lo < 0 Then hi = lo
+        Else
+            Do
+                hi = hi + paso
+                paso = 2 * paso
+            Loop Until sc - sb * HPieCamara(i, hi, nivel, aire) - hi < 0
+        End If
+        For it = 1 To 60
+            q = 0.5 * (lo + hi)
+            If sc - sb * HPieCamara(i, q, nivel, aire) - q >= 0 Then lo = q Else hi = q
+        Next it
+        q = 0.5 * (lo + hi)
+        HPieCamara(i, q, nivel, aire)
+        dnivel(i) = nivel
+        dqdis(i) = q
+        Return (sc - q) / sb
+    End Function
+
+    ''' <summary>
+    ''' Feed tank with a check valve: diameters of the tank and connection, bottom, initial water
+    ''' level. A closed tank (lar > 0) is a lying cylinder of length lar that starts full and lets
+    ''' air in through nv orifices of diameter dor.
+    ''' </summary>
+    Sub IniciarTanque(ByVal i As Integer, ByVal dtq As Single, ByVal dc As Single, ByVal fondo As Single, ByVal nivel As Single, _
+                      ByVal lar As Single, ByVal nv As Single, ByVal dor As Single)
+        dfondo(i) = fondo
+        dnivel(i) = nivel
+        dlar(i) = lar
+        darea(i) = Math.PI * dtq ^ 2 / 4
+        ' Velocity head lost in the connection; air valves add the air's orifice head, in water.
+        dka(i) = 1 / (2 * 9.81 * (Math.PI * dc ^ 2 / 4) ^ 2)
+        If lar > 0 Then
+            dka(i) = dka(i) + raire / (2 * 9.81 * (nv * Math.PI * dor ^ 2 / 4) ^ 2)
+            dtecho(i) = fondo + dtq
+            dvol(i) = darea(i) * lar
+        Else
+            dvol(i) = darea(i) * (nivel - fondo)
+        End If
+        daire(i) = 0
+    End Sub
+
+    ''' <summary>
+    ''' Node with a feed tank: closed valve while the node head stays at or above the water level,
+    ''' else the tank feeds q with Hp = nivel - ka.q^2, until it is empty.
+    ''' </summary>
+    Function HTanque(ByVal i As Integer, ByVal sc As Double, ByVal sb As Double) As Double
+        Dim r, q, lo, hi, v As Double
+        Dim it As Integer
+        r = sb * dnivel(i) - sc
+        If r <= 0 Or dvol(i) <= 0 Then Return sc / sb
+        q = 2 * r / (1 + Math.Sqrt(1 + 4 * sb * dka(i) * r))
+        If q * dt > dvol(i) Then q = dvol(i) / dt
+        dvol(i) = dvol(i) - q * dt
+        daire(i) = daire(i) + q * dt
+        If dlar(i) > 0 Then
+            ' Level of a lying cylinder holding dvol: bisection on the segment area.
+            lo = 0
+            hi = 1
+            For it = 1 To 40
+                v = 0.5 * (lo + hi)
+                If (Math.Acos(1 - 2 * v) - (1 - 2 * v) * Math.Sqrt(1 - (1 - 2 * v) ^ 2)) / Math.PI * darea(i) * dlar(i) < dvol(i) Then lo = v Else hi = v
+            Next it
+            dnivel(i) = dfondo(i) + (dtecho(i) - dfondo(i)) * 0.5 * (lo + hi)
+            If q > qvmaxn(i) Then qvmaxn(i) = q
+            If daire(i) > vmaxn(i) Then vmaxn(i) = daire(i)
+        Else
+            dnivel(i) = dfondo(i) + dvol(i) / darea(i)
+        End If
+        Return (sc + q) / sb
+    End Function
+
+    ''' <summary>
+    ''' Air valve: n orifices of diameter dor; retiene keeps the air that came in (type 6).
+    ''' </summary>
+    Sub IniciarVentosa(ByVal i As Integer, ByVal n As Single, ByVal dor As Single, ByVal retiene As Boolean)
+        dka(i) = 0
+        If n * dor > 0 Then dka(i) = raire / (2 * 9.81 * (n * Math.PI * dor ^ 2 / 4) ^ 2)
+        dretiene(i) = retiene
+        daire(i) = 0
+        dvol(i) = 0
+    End Sub
+
+    ''' <summary>
+    ''' Node with an air valve. Air comes in when the head falls below the node elevation, with
+    ''' Hp = zn - ka.Qa^2. Type 5 lets it out again (Hp = zn + ka.Qa^2) and shuts when the pocket is
+    ''' gone; type 6 keeps it (dvol is its volume at atmospheric pressure), compressed isothermally.
+    ''' </summary>
+    Function HVentosa(ByVal i As Integer, ByVal sc As Double, ByVal sb As Double) As Double
+        Dim r, q, lo, hi, hp As Double
+        Dim it As Integer
+        If dka(i) = 0 Then Return sc / sb
+        r = sb * zn(i) - sc
+        If Not dretiene(i) Then
+            If daire(i) <= 0 And r <= 0 Then Return sc / sb
+            q = 2 * r / (1 + Math.Sqrt(1 + 4 * sb * dka(i) * Math.Abs(r)))
+            ' The pocket cannot give out more air than it holds; then the valve shuts.
+            If daire(i) + q * dt < 0 Then q = -daire(i) / dt
+            daire(i) = daire(i) + q * dt
+            hp = (sc + q) / sb
+        Else
+            If dvol(i) <= 0 And r <= 0 Then Return sc / sb
+            ' Pocket volume from continuity less the volume of its air at the head hp: decreasing in hp.
+            lo = zn(i) - hatm + 0.000001
+            hi = Math.Max(sc / sb, zn(i)) + 1
+            Do While VolVentosa(i, hi, sc, sb) > 0
+                hi = hi + 2 * (hi - lo)
+            Loop
+            For it = 1 To 60
+                hp = 0.5 * (lo + hi)
+                If VolVentosa(i, hp, sc, sb) > 0 Then lo = hp Else hi = hp
+            Next it
+            hp = 0.5 * (lo + hi)
+            q = 0
+            If hp < zn(i) Then q = Math.Sqrt((zn(i) - hp) / dka(i))
+            dvol(i) = dvol(i) + q * dt
+            daire(i) = dvol(i) * hatm / (hp - zn(i) + hatm)
+        End If
+        If daire(i) > vmaxn(i) Then vmaxn(i) = daire(i)
+        If Math.Abs(q) > qvmaxn(i) Then qvmaxn(i) = Math.Abs(q)
+        Return hp
+    End Function
+
+    Private Function VolVentosa(ByVal i As Integer, ByVal hp As Double, ByVal sc As Double, ByVal sb As Double) As Double
+        Dim q As Double = 0
+        If hp < zn(i) Then q = Math.Sqrt((zn(i) - hp) / dka(i))
+        Return (dvol(i) + q * dt) * hatm / (hp - zn(i) + hatm) - daire(i) - dt * (sb * hp - sc)
+    End Function
+
+    ''' <summary>
+    ''' Relief valve: n valves opening at pressure p1 (m), fully open at p2 with flow qf each (m3/s).
+    ''' </summary>
+    Sub IniciarAliviadora(ByVal i As Integer, ByVal n As Single, ByVal p1 As Single, ByVal p2 As Single, ByVal qf As Single)
+        dnum(i) = n
+        dp1(i) = p1
+        dp2(i) = p2
+        dqf(i) = qf
+    End Sub
+
+    ''' <summary>
+    ''' Flow out of the relief valves at node head hp: the lift grows linearly from p1 to p2 and
+    ''' the valve discharges as an orifice, n.qf.lift.sqrt(p / p2).
+    ''' </summary>
+    Function QAliviadora(ByVal i As Integer, ByVal hp As Double) As Double
+        Dim p, alza As Double
+        p = hp - zn(i)
+        If p <= dp1(i) Then Return 0
+        alza = 1
+        If p < dp2(i) Then alza = (p - dp1(i)) / (dp2(i) - dp1(i))
+        Return dnum(i) * dqf(i) * alza * Math.Sqrt(p / dp2(i))
+    End Function
+
+    ''' <summary>
+    ''' Node with relief valves (10) and, for 11 and 12, the outflow through the orifice (and the
+    ''' shut-off valve of 12): the head where the pipe ends give what the node lets out.
+    ''' </summary>
+    Function HAliviadora(ByVal i As Integer, ByVal sc As Double, ByVal sb As Double) As Double
+        Dim lo, hi, hp As Double
+        Dim it As Integer
+        lo = zn(i)
+        hi = sc / sb
+        If hi <= lo Then Return hi
+        For it = 1 To 60
+            hp = 0.5 * (lo + hi)
+            If sc - sb * hp - QAliviadora(i, hp) - QSalidaAliviadora(i, hp) > 0 Then lo = hp Else hi = hp
+        Next it
+        Return 0.5 * (lo + hi)
+    End Function
+
+    Private Function QSalidaAliviadora(ByVal i As Integer, ByVal hp As Double) As Double
+        Return 0
+    End Function
+
+End Class
