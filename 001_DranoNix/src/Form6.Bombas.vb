@@ -40,11 +40,16 @@ Partial Public Class Form6
     ''' cs - bs Q and the discharge head cd + bd Q: a sump (bs = 0) and every pipe end of the node,
     ''' or for 32 and 48 the pipes that arrive and the pipes that leave. A tripping pump takes its
     ''' new speed from the mean of the torques at the start and at the end of the step.
+    ''' With a device (17 to 24) the node is solved by the device's routine of Form6.Dispositivos
+    ''' (the same as for types 1 to 4 and 10), the pumps taken as one more pipe end: their flow
+    ''' straightened about the node head of the last step.
     ''' </summary>
     Private Sub NudoBomba(ByVal i As Integer, ByRef hp As Single, ByRef qx As Single)
         Dim e As Integer
-        Dim cs, bs, cd, bd, a0, b0, Q As Double
+        Dim cs, bs, cd, bd, a0, b0, Q, h1, s1 As Double
         Dim interna As Boolean = (tnudo(i) = 32 Or tnudo(i) = 48)
+        Dim corre As Boolean = (tnudo(i) = 13 Or tnudo(i) = 17 Or tnudo(i) = 19 Or tnudo(i) = 23)
+        Dim equipo As Boolean = (tnudo(i) >= 17 And tnudo(i) <= 24)
 
         If inicio Then
             IniciarBomba(i)
@@ -59,24 +64,41 @@ Partial Public Class Form6
             cs = ee(ijoe(i) + 37)
             Lado(0, cd, bd)
         End If
-        Select Case tnudo(i)
-            Case 13, 17, 19, 23
+        a0 = alfaB(i)
+        If Not corre Then
+            b0 = Bomba(i, qB(i), 2)
+            alfaB(i) = a0 - dt * kB(i) * b0
+        End If
+        If equipo Then
+            h1 = hnodo(i)
+            Q = CaudalBomba(i, cs, 0, h1, 0)
+            s1 = (CaudalBomba(i, cs, 0, h1 + 0.05, 0) - CaudalBomba(i, cs, 0, h1 - 0.05, 0)) / 0.1
+            Select Case tnudo(i)
+                Case 17 To 20
+                    hp = HCamara(i, sc + Q - s1 * h1, sb - s1)
+                Case 21, 22
+                    hp = HTanque(i, sc + Q - s1 * h1, sb - s1)
+                Case Else
+                    hp = HAliviadora(i, sc + Q - s1 * h1, sb - s1)
+            End Select
+            Q = Q + s1 * (hp - h1)
+        Else
+            Q = CaudalBomba(i, cs, bs, cd, bd)
+            hp = cd + bd * Q
+        End If
+        If Not corre Then
+            alfaB(i) = a0 - dt * kB(i) * (b0 + Bomba(i, Q, 2)) / 2
+            If Not equipo Then
                 Q = CaudalBomba(i, cs, bs, cd, bd)
-            Case Else
-                a0 = alfaB(i)
-                b0 = Bomba(i, qB(i), 2)
-                alfaB(i) = a0 - dt * kB(i) * b0
-                Q = CaudalBomba(i, cs, bs, cd, bd)
-                alfaB(i) = a0 - dt * kB(i) * (b0 + Bomba(i, Q, 2)) / 2
-                Q = CaudalBomba(i, cs, bs, cd, bd)
-        End Select
+                hp = cd + bd * Q
+            End If
+        End If
         qB(i) = Q
         revn(i) = alfaB(i)
-        hp = cd + bd * Q
         For e = 1 To ne
             If interna And es(e) = -1 Then eh(e) = cs - bs * Q Else eh(e) = hp
         Next
-        If interna Then qx = 0 Else qx = -Q
+        If interna Then qx = 0 Else qx = sc - sb * hp
     End Sub
 
     ''' <summary>
@@ -142,6 +164,21 @@ Partial Public Class Form6
         qRB(i) = qB(i) / ee(j + 1)
         hRB(i) = P1 + P2 * qRB(i) + P3 * qRB(i) ^ 2
         If ee(j + 36) > 0 Then kpB(i) = ee(j + 35) / ee(j + 36) ^ 2
+        ' The device of 17 to 24 from its slots (Form9's nfe), in SI: cu leaves the diameter at 38
+        ' in m (for 23 and 24, where 38 is the count, divided by 1000), the rest as entered.
+        If tnudo(i) >= 17 And tnudo(i) <= 24 And darea Is Nothing Then IniciarDispositivos(hn)
+        Select Case tnudo(i)
+            Case 17, 18
+                IniciarCamara(i, ee(j + 68), ee(j + 38), ee(j + 39) / 1000, ee(j + 71), ee(j + 40), ee(j + 41), ee(j + 44), ee(j + 42), ee(j + 43), ee(j + 45), hn(i))
+            Case 19, 20
+                IniciarCamara(i, 1, ee(j + 38), ee(j + 39) / 1000, ee(j + 71), ee(j + 41), 0, hn(i), ee(j + 42), ee(j + 43), 0, hn(i))
+            Case 21
+                IniciarTanque(i, ee(j + 38), ee(j + 39) / 1000, ee(j + 40), ee(j + 41), 0, 0, 0)
+            Case 22
+                IniciarTanque(i, ee(j + 38), ee(j + 39) / 1000, ee(j + 40), ee(j + 40) + ee(j + 38), ee(j + 41), ee(j + 42), ee(j + 43) / 1000)
+            Case 23, 24
+                IniciarAliviadora(i, 1000 * ee(j + 38), ee(j + 39), ee(j + 40), ee(j + 41) / 1000)
+        End Select
         ' I = GD2 / 4; cu leaves GD2 divided by 1000.
         wR = Math.PI * ee(j + 2) / 30
         kB(i) = g * 1000 * qRB(i) * hRB(i) / ((E1 + E2 * qRB(i) + E3 * qRB(i) ^ 2) * wR ^ 2 * 250 * ee(j + 3))

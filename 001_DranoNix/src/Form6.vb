@@ -433,7 +433,7 @@ Public Class Form6
                 NudoNivel(ee(ijoe(i) + 1), hp, qx)
             Case 8, 9, 35, 40
                 NudoOrificio(i, hp, qx)
-            Case 13 To 16, 32, 48
+            Case 13 To 24, 32, 48
                 ' Pumps: Form6.Bombas.vb.
                 NudoBomba(i, hp, qx)
             Case Else

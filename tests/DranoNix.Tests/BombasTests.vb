@@ -2,8 +2,14 @@
 Public Class BombasTests
     Implements IDisposable
 
+    ''' <summary>
+    ''' Also puts back what Estacion and the runs set and Principal does not reset.
+    ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         Cerrar()
+        dt = 0
+        tfinal = 0
+        nimpi(2) = 0
     End Sub
 
     ''' <summary>
@@ -146,6 +152,36 @@ Public Class BombasTests
         Correr()
         Assert.True(qnt(Fila(10), 1) > 0.08)
         Assert.True(revoluc(itg, 1) < -0.3)
+    End Sub
+
+    ''' <summary>
+    ''' The devices at the pump (the routines of types 1 to 4) cut the downsurge: an air vessel
+    ''' (18: 2 m wide, water 3 m deep under 3 m of air) and a surge tower (20: 3 m wide) hold most
+    ''' of the head at the pump and along the line; an open feed tank (21, level 35 m) holds it at
+    ''' its level while it feeds.
+    ''' </summary>
+    <Fact>
+    Public Sub Tipos18A21DispositivosCortanLaDepresion()
+        For Each tipo As Integer In {18, 20, 21}
+            Cerrar()
+            Estacion(tipo)
+            Dim j As Integer = ijoe(1)
+            Dim d() As Single = {2000, 300, 0, 6, 0, 0, 3, 1.2}
+            If tipo = 20 Then d = {3000, 500, 0, 40, 0, 0}
+            If tipo = 21 Then d = {3000, 400, 30, 35}
+            For m As Integer = 0 To d.Length - 1
+                ee(j + 38 + m) = d(m)
+            Next
+            ee(j + 68) = 1
+            ee(j + 71) = 5
+            Correr()
+            Assert.True(qnt(Fila(2), 1) < -0.04)
+            If tipo = 21 Then
+                Assert.InRange(grafico(Fila(2), 1), 34, 35.1)
+            Else
+                Assert.True(grafico(Fila(2), 1) > 50 And grafico(Fila(25), 2) > 45)
+            End If
+        Next
     End Sub
 
     ''' <summary>
