@@ -119,8 +119,8 @@ Partial Public Class Form6
     End Sub
 
     ''' <summary>
-    ''' Sets node i's pump up from ee (in SI after cu) at the initial flow: -qn (calpre1) from a sump, for 32
-    ''' and 48 the flow of the pipes that leave the node.
+    ''' Sets node i's pump up from ee (in SI after cu) at the initial flow: -qn (calpre1) from a
+    ''' sump, for 32 and 48 the flow of the pipes that leave the node.
     ''' </summary>
     Private Sub IniciarBomba(ByVal i As Integer)
         Dim j, k, n As Integer
