@@ -1,10 +1,10 @@
 ''' <summary>
 ''' Boundary conditions of the protection devices (node types 1 to 6 and 10 to 12), all in SI.
-''' Contract of every device: the pipe ends at node i give the flow into the node as
-''' sc - sb * Hp (sc = sum of C/B, sb = sum of 1/B over the ends); each H... function takes sc and
-''' sb, returns the node head Hp for the new time step and advances the device state, which is kept
-''' per node in the arrays below. Each Iniciar... routine takes its data as arguments (not from ee),
-''' so that the pump types with a device (17 to 24) can give their own slots.
+''' Contract of every device model: at one head hp the pipe ends of node i bring sc - hp * sb
+''' (Extremos, see CondicionNudo); each H... function takes sc and sb, returns the node head for
+''' the new time step and advances the device state, kept per node in the arrays below. Each
+''' Iniciar... routine takes its data as arguments in SI (not from ee), so that the pump types with
+''' a device (17 to 24) can give their own slots; the arrays are sized by NudoDispositivo.
 ''' </summary>
 Partial Class Form6
 
@@ -15,7 +15,7 @@ Partial Class Form6
     ' Device state per node: area of the vessel, tower or tank (m2), area and length of the
     ' connection, loss coefficients (s2/m5) into and out of the device, bottom and top elevation,
     ' water level, air volume (m3), p.V^n constant, exponent, flow into the device (m3/s), water
-    ' volume of a tank, tank shape (0 upright, 1 lying cylinder of length dlar).
+    ' volume of a tank, length of a lying tank (0 for an upright one).
     Private darea(), dacon(), dlcon(), dkent(), dksal(), dfondo(), dtecho(), dnivel() As Double
     Private daire(), dcte(), dexpo(), dqdis(), dvol(), dlar() As Double
     ' Air valves: orifice coefficient ka (Hp = zn -+ ka.Qa^2), air kept or let out. Relief valves:
@@ -25,33 +25,49 @@ Partial Class Form6
     Private dnum(), dp1(), dp2(), dqf() As Double
 
     ''' <summary>
-    ''' Sizes the state arrays and reads each device node's data from ee (after CU). h0 is the
-    ''' initial head of each node.
+    ''' Types 1 to 6 and 10 to 12 (CondicionNudo's contract). While inicio is True it reads the
+    ''' node's data from ee: diameters in mm and the relief flow ee(j+4) in l/s, which cu leaves as
+    ''' they are, are turned to m and m3/s here.
     ''' </summary>
-    Sub IniciarDispositivos(ByVal h0() As Single)
-        Dim i, j As Integer
-        ReDim darea(cnudo), dacon(cnudo), dlcon(cnudo), dkent(cnudo), dksal(cnudo), dfondo(cnudo)
-        ReDim dtecho(cnudo), dnivel(cnudo), daire(cnudo), dcte(cnudo), dexpo(cnudo), dqdis(cnudo)
-        ReDim dvol(cnudo), dlar(cnudo), dka(cnudo), dretiene(cnudo), dnum(cnudo), dp1(cnudo), dp2(cnudo), dqf(cnudo)
-        For i = 1 To cnudo
-            j = ijoe(i)
-            vmaxn(i) = 0
-            qvmaxn(i) = 0
+    Private Sub NudoDispositivo(ByVal i As Integer, ByRef hp As Single, ByRef qx As Single)
+        Dim j As Integer = ijoe(i)
+        If inicio Then
+            If darea Is Nothing Then
+                ReDim darea(cnudo), dacon(cnudo), dlcon(cnudo), dkent(cnudo), dksal(cnudo), dfondo(cnudo)
+                ReDim dtecho(cnudo), dnivel(cnudo), daire(cnudo), dcte(cnudo), dexpo(cnudo), dqdis(cnudo)
+                ReDim dvol(cnudo), dlar(cnudo), dka(cnudo), dretiene(cnudo), dnum(cnudo), dp1(cnudo), dp2(cnudo), dqf(cnudo)
+            End If
             Select Case tnudo(i)
                 Case 1
-                    IniciarCamara(i, ee(j + 18), ee(j + 1), ee(j + 2), ee(j + 36), ee(j + 3), ee(j + 4), ee(j + 23), ee(j + 5), ee(j + 6), ee(j + 8), h0(i))
+                    IniciarCamara(i, ee(j + 18), ee(j + 1) / 1000, ee(j + 2) / 1000, ee(j + 36), ee(j + 3), ee(j + 4), ee(j + 23), ee(j + 5), ee(j + 6), ee(j + 8), hn(i))
                 Case 2
-                    IniciarCamara(i, 1, ee(j + 1), ee(j + 2), ee(j + 36), ee(j + 3), 0, h0(i), ee(j + 5), ee(j + 6), 0, h0(i))
+                    IniciarCamara(i, 1, ee(j + 1) / 1000, ee(j + 2) / 1000, ee(j + 36), ee(j + 3), 0, hn(i), ee(j + 5), ee(j + 6), 0, hn(i))
                 Case 3
-                    IniciarTanque(i, ee(j + 1), ee(j + 2), ee(j + 3), ee(j + 12), 0, 0, 0)
+                    IniciarTanque(i, ee(j + 1) / 1000, ee(j + 2) / 1000, ee(j + 3), ee(j + 12), 0, 0, 0)
                 Case 4
-                    IniciarTanque(i, ee(j + 1), ee(j + 2), ee(j + 3), ee(j + 3) + ee(j + 1), ee(j + 4), ee(j + 5), ee(j + 6))
+                    IniciarTanque(i, ee(j + 1) / 1000, ee(j + 2) / 1000, ee(j + 3), ee(j + 3) + ee(j + 1) / 1000, ee(j + 4), ee(j + 5), ee(j + 6) / 1000)
                 Case 5, 6
-                    IniciarVentosa(i, ee(j + 1), ee(j + 2), tnudo(i) = 6)
+                    IniciarVentosa(i, ee(j + 1), ee(j + 2) / 1000, tnudo(i) = 6)
                 Case 10, 11, 12
-                    IniciarAliviadora(i, ee(j + 1), ee(j + 2), ee(j + 3), ee(j + 4))
+                    IniciarAliviadora(i, ee(j + 1), ee(j + 2), ee(j + 3), ee(j + 4) / 1000)
             End Select
-        Next i
+            hp = hn(i)
+            qx = 0
+            Igualar(hp)
+            Exit Sub
+        End If
+        Select Case tnudo(i)
+            Case 1, 2
+                hp = HCamara(i, sc, sb)
+            Case 3, 4
+                hp = HTanque(i, sc, sb)
+            Case 5, 6
+                hp = HVentosa(i, sc, sb)
+            Case 10, 11, 12
+                hp = HAliviadora(i, sc, sb)
+        End Select
+        qx = sc - hp * sb
+        Igualar(hp)
     End Sub
 
     ''' <summary>
@@ -291,8 +307,29 @@ Partial Class Form6
         Return 0.5 * (lo + hi)
     End Function
 
+    ''' <summary>
+    ''' Outflow at head hp through the orifice of types 11 and 12 (cd from the nominal pressure head
+    ''' ee(j+5) and flow ee(j+6), as type 8), for 12 behind its shut-off valve (type ee(j+7),
+    ''' diameter ee(j+8) mm) at the opening of its Form14 table (ee(j+9) rows from ee(j+12)).
+    ''' </summary>
     Private Function QSalidaAliviadora(ByVal i As Integer, ByVal hp As Double) As Double
-        Return 0
+        Dim j As Integer = ijoe(i)
+        Dim cd, tau As Single
+        Dim p As Integer
+        If tnudo(i) = 10 Or hp <= zn(i) Then Return 0
+        cd = ee(j + 6) / Math.Sqrt(ee(j + 5))
+        If tnudo(i) = 12 And ee(j + 9) >= 1 Then
+            ' The table as Apertura reads type 9's, four slots further on.
+            tau = ee(j + 11 + 2 * ee(j + 9)) / 100
+            If t <= ee(j + 12) Then tau = ee(j + 13) / 100
+            For p = 2 To CInt(ee(j + 9))
+                If t > ee(j + 8 + 2 * p) And t <= ee(j + 10 + 2 * p) Then
+                    tau = (ee(j + 9 + 2 * p) + (ee(j + 11 + 2 * p) - ee(j + 9 + 2 * p)) * (t - ee(j + 8 + 2 * p)) / (ee(j + 10 + 2 * p) - ee(j + 8 + 2 * p))) / 100
+                End If
+            Next
+            cd = Valvula(ee(j + 7), ee(j + 8), tau, cd)
+        End If
+        Return cd * Math.Sqrt(hp - zn(i))
     End Function
 
 End Class

@@ -433,6 +433,9 @@ Public Class Form6
                 NudoNivel(ee(ijoe(i) + 1), hp, qx)
             Case 8, 9, 35, 40
                 NudoOrificio(i, hp, qx)
+            Case 1 To 6, 10, 11, 12
+                ' Protection devices: Form6.Dispositivos.vb.
+                NudoDispositivo(i, hp, qx)
             Case Else
                 Return False
         End Select

@@ -182,7 +182,7 @@ Public Class ModeladoTests
     <Fact>
     Public Sub TipoSinModeloSeRechaza()
         Dim f As Form1 = Preset(1)
-        tnudo(5) = 5
+        tnudo(5) = 36
         t = 0
         Dim textos As List(Of String) = Modelar(f)
         Assert.Contains("още не се моделира", textos.Last())
