@@ -52,6 +52,8 @@ Partial Public Class Form6
         Dim equipo As Boolean = (tnudo(i) >= 17 And tnudo(i) <= 24)
 
         If inicio Then
+            ' NudoDispositivo sizes the device arrays then.
+            If equipo Then NudoDispositivo(i, hp, qx)
             IniciarBomba(i)
             hp = hn(i)
             Igualar(hp)
@@ -166,7 +168,6 @@ Partial Public Class Form6
         If ee(j + 36) > 0 Then kpB(i) = ee(j + 35) / ee(j + 36) ^ 2
         ' The device of 17 to 24 from its slots (Form9's nfe), in SI: cu leaves the diameter at 38
         ' in m (for 23 and 24, where 38 is the count, divided by 1000), the rest as entered.
-        If tnudo(i) >= 17 And tnudo(i) <= 24 And darea Is Nothing Then IniciarDispositivos(hn)
         Select Case tnudo(i)
             Case 17, 18
                 IniciarCamara(i, ee(j + 68), ee(j + 38), ee(j + 39) / 1000, ee(j + 71), ee(j + 40), ee(j + 41), ee(j + 44), ee(j + 42), ee(j + 43), ee(j + 45), hn(i))
