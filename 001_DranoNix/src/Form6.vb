@@ -434,6 +434,12 @@ Public Class Form6
                 NudoNivel(ee(ijoe(i) + 1), hp, qx)
             Case 8, 9, 35, 40
                 NudoOrificio(i, hp, qx)
+            Case 1 To 6, 10, 11, 12
+                ' Protection devices: Form6.Dispositivos.vb.
+                NudoDispositivo(i, hp, qx)
+            Case 13 To 24, 32, 48
+                ' Pumps: Form6.Bombas.vb.
+                NudoBomba(i, hp, qx)
             Case Else
                 Return False
         End Select

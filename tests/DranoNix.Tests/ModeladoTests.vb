@@ -199,7 +199,7 @@ Public Class ModeladoTests
     Public Sub TipoSinModeloSeRechaza()
         Dim f As Form1 = Preset(1)
         t = 1
-        tnudo(5) = 5
+        tnudo(5) = 36
         Dim textos As List(Of String) = Modelar(f)
         Assert.Contains("още не се моделира", textos.Last())
         Assert.Equal(0.0F, t)
