@@ -27,6 +27,49 @@ Partial Class Form6
     Private alfaTurb(), aperTurb(), aper0Turb() As Single
 
     ''' <summary>
+    ''' Boundary condition of a plant at node i (contract at CondicionNudo). At t = 0 the turbines
+    ''' pass the flow of the initial state: 25 and 26 at the rated speed, 27 standing. The guide
+    ''' vanes move straight, a full stroke between closed and the opening of best efficiency taking
+    ''' ee(j+8) s: 25 and 26 close, 27 opens up to that opening. 25 stays on the grid at the rated
+    ''' speed; 26 is off it, so the turbine's torque alone turns the masses GD2 ee(j+3) of each unit
+    ''' (in 1000 kg·m2 after CU); 27 speeds up the same way until it reaches the rated speed, where
+    ''' it is put on the grid and stays.
+    ''' </summary>
+    Private Sub NudoTurbina(ByVal i As Integer, ByRef hp As Single, ByRef qx As Single)
+        Dim j As Integer = ijoe(i)
+        Dim h1, q, kl As Double
+
+        If ee(j + 10) > 0 Then kl = ee(j + 9) / ee(j + 10) ^ 2
+        If inicio Then
+            If alfaTurb Is Nothing Then ReDim alfaTurb(cnudo), aperTurb(cnudo), aper0Turb(cnudo)
+            alfaTurb(i) = If(tnudo(i) = 27, 0, 1)
+            q = qext0(i)
+            aper0Turb(i) = q / QTurbina(i, hn(i) - ee(j + 11) - kl * q * Math.Abs(q), alfaTurb(i), 1)
+            aperTurb(i) = aper0Turb(i)
+            revn(i) = alfaTurb(i)
+            hp = hn(i)
+            qx = q
+            Igualar(hp)
+            Exit Sub
+        End If
+        If tnudo(i) = 27 Then
+            aperTurb(i) = Math.Min(aper0Turb(i) + t / ee(j + 8), Math.Max(aper0Turb(i), 1))
+        Else
+            aperTurb(i) = Math.Max(aper0Turb(i) - t / ee(j + 8), 0)
+        End If
+        ResolverTurbina(i, sc, sb, h1, q)
+        hp = h1
+        qx = q
+        Igualar(hp)
+        If tnudo(i) = 26 Or alfaTurb(i) < 1 Then
+            alfaTurb(i) += dt * TTurbina(i, h1 - ee(j + 11) - kl * q * Math.Abs(q), alfaTurb(i), aperTurb(i)) _
+                / (ee(j + 3) * 1000 / 4 * ee(j + 2) * Math.PI / 30)
+            If tnudo(i) = 27 Then alfaTurb(i) = Math.Min(alfaTurb(i), 1)
+        End If
+        revn(i) = alfaTurb(i)
+    End Sub
+
+    ''' <summary>
     ''' Reads table tabla at specific speed ns and unit speed x (share of the optimal one),
     ''' straight between the points, held at the ends.
     ''' </summary>

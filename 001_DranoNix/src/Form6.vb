@@ -432,6 +432,8 @@ Public Class Form6
                 NudoCaudal(ee(ijoe(i) + 1), hp, qx)
             Case 7
                 NudoNivel(ee(ijoe(i) + 1), hp, qx)
+            Case 25, 26, 27
+                NudoTurbina(i, hp, qx)
             Case Else
                 Return False
         End Select
