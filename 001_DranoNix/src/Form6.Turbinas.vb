@@ -43,7 +43,7 @@ Partial Class Form6
         If inicio Then
             If alfaTurb Is Nothing Then ReDim alfaTurb(cnudo), aperTurb(cnudo), aper0Turb(cnudo)
             alfaTurb(i) = If(tnudo(i) = 27, 0, 1)
-            q = qext0(i)
+            q = qn(i)
             aper0Turb(i) = q / QTurbina(i, hn(i) - ee(j + 11) - kl * q * Math.Abs(q), alfaTurb(i), 1)
             aperTurb(i) = aper0Turb(i)
             revn(i) = alfaTurb(i)

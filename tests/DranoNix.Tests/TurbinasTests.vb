@@ -2,8 +2,12 @@
 Public Class TurbinasTests
     Implements IDisposable
 
+    ' The run leaves its discretisation and plotted nodes; the next Form1 needs them cleared.
     Public Sub Dispose() Implements IDisposable.Dispose
         Cerrar()
+        dt = 0
+        tfinal = 0
+        nimpi(1) = 0
     End Sub
 
     ''' <summary>
@@ -80,7 +84,7 @@ Public Class TurbinasTests
     <Fact>
     Public Sub VecTipo26SeEmbalaSegunSusRevolucionesEspecificas()
         For Each ns As Single In {110, 680}
-            Cerrar()
+            Dispose()
             Dim f As Form1 = Planta(26, ns, 300, 60)
             Assert.Empty(Modelirane(f))
             Assert.Equal(1, revoluc(0, 1))
