@@ -440,6 +440,9 @@ Public Class Form6
             Case 13 To 24, 32, 48
                 ' Pumps: Form6.Bombas.vb.
                 NudoBomba(i, hp, qx)
+            Case 25, 26, 27
+                ' Hydro plants: Form6.Turbinas.vb.
+                NudoTurbina(i, hp, qx)
             Case Else
                 Return False
         End Select
