@@ -288,8 +288,10 @@ Public Class Form9
         End If
 
         ' PorTipoDeNodo only appends, so the detail rows and curve points of the previous node are
-        ' cleared first.
+        ' cleared first. The curve grid is unbound before its table is emptied, so that it does not
+        ' leave a cell of a row that is gone.
         DataGridView2.Rows.Clear()
+        DataGridView3.DataSource = Nothing
         myDataTable2.Clear()
         nodo = i
         PorTipoDeNodo(i)

@@ -164,4 +164,19 @@ Public Class DatosNodosTests
         Assert.Contains("Тип спирателен кран = Игла", Informe(p))
     End Sub
 
+    ' The pump curve grid of node 1 is emptied when another node is shown.
+    <Fact>
+    Public Sub DeBombaAOtroNudoSinError()
+        Dim p As Form1 = Principal()
+        Dim f As Form9 = Abrir(p)
+        Llenar(f, 14)
+        Responder(Sub() f.Button2.PerformClick())
+        f = Abrir(p)
+        Ir(f, 1)
+        Assert.Equal(3, f.DataGridView3.RowCount - 1)
+        f.DataGridView3.CurrentCell = f.DataGridView3.Rows(2).Cells(1)
+        Ir(f, 2)
+        Assert.Equal(0, f.DataGridView3.RowCount)
+    End Sub
+
 End Class
