@@ -1685,7 +1685,7 @@ Public Class Form9
         cden(15) = 7
         nfe(15, 7) = 38
 
-        cden(16) = 9
+        cden(16) = 10
         nfe(16, 7) = 38
         nfe(16, 8) = 39
 
@@ -1853,6 +1853,8 @@ Public Class Form9
 
                     Dim CellCbb As New DataGridViewButtonCell
                     DataGridView2.Rows(8).Cells(1) = CellCbb
+                    ' Row 9 opens the four-quadrant curves (DataGridView2_CellClick).
+                    DataGridView2.Rows(9).Cells(1) = New DataGridViewButtonCell
 
                 End If
                 If tnudo(i) = 48 Then

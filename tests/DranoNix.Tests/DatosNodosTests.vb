@@ -179,4 +179,24 @@ Public Class DatosNodosTests
         Assert.Equal(0, f.DataGridView3.RowCount)
     End Sub
 
+    ' Type 16's last row opens Form14 on the four-quadrant curves held in CurvasWHT(0).
+    <Fact>
+    Public Sub CurvasDeCuatroCuadrantesSeAbrenDesdeElTipo16()
+        Dim p As Form1 = Principal()
+        Dim f As Form9 = Abrir(p)
+        Llenar(f, 16)
+        Responder(Sub() f.Button2.PerformClick())
+        CurvasWHT.Clear()
+        CurvasWHT.Add(New Double(,) {{0, 0, 0}, {0, 1, 1}, {Math.PI, -1, -1}})
+        f = Abrir(p)
+        Ir(f, 1)
+        Assert.Equal(10, f.DataGridView2.RowCount)
+        GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+            .Invoke(f.DataGridView2, {New DataGridViewCellEventArgs(1, 9)})
+        Dim l As Form14 = Global.DranoNix.My.MyProject.Forms.Form14
+        Assert.True(l.Visible)
+        Assert.Equal(Math.PI, CDbl(l.DataGridView2.Rows(1).Cells(0).Value), 5)
+        CurvasWHT.Clear()
+    End Sub
+
 End Class
