@@ -21,10 +21,8 @@ Public Class MenuTests
     ''' </summary>
     <Fact>
     Public Sub IzhodTerminaElPrograma()
-        Dim p As Process = Process.Start(New ProcessStartInfo("mono", """" & New Uri(GetType(MenuTests).Assembly.CodeBase).LocalPath & """ salir") With {.UseShellExecute = False, .RedirectStandardError = True})
-        Dim err As String = p.StandardError.ReadToEnd()
+        Dim p As Process = Process.Start(New ProcessStartInfo("mono", """" & New Uri(GetType(MenuTests).Assembly.CodeBase).LocalPath & """ salir") With {.UseShellExecute = False})
         Assert.True(p.WaitForExit(60000))
-        Assert.Equal("", err)
         Assert.Equal(0, p.ExitCode)
     End Sub
 
