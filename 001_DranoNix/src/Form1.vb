@@ -1194,7 +1194,7 @@ titulo: '------------------------------------------
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Диаметър на водната кула = " & Format(ee(j + 38), "####0.00") & " мм"
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Диаметър на тръбната връзка = " & Format(ee(j + 39), "####0.00 мм")
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Дължина на тръбната връзка = " & Format(ee(j + 71), "#####0.00") & " м"
-                            Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Кота дъно водна кула = " & Format(ee(j + 40), "###0.00") & " м"
+                            Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Кота дъно водна кула = " & Format(ee(j + 41), "###0.00") & " м"
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Коеф. загуби при втичане = " & Format(ee(j + 42), "####0.00") & " с2/м5"
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Коеф. загуби при изтичане = " & Format(ee(j + 43), "####0.00") & " с2/м5"
 
@@ -1202,7 +1202,7 @@ titulo: '------------------------------------------
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Диаметър на резервоара = " & Format(ee(j + 38), "####0.00") & " мм"
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Диаметър на тръбната връзка = " & Format(ee(j + 39), "####0.00 мм")
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Кота дъно резервоар = " & Format(ee(j + 40), "###0.00") & " м"
-                            Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Кота работно водно ниво в резервоара = " & Format(ee(j + 60), "####0.00") & " м"
+                            Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Кота работно водно ниво в резервоара = " & Format(ee(j + 41), "####0.00") & " м"
 
                         Case 22
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Диаметър на резервоара = " & Format(ee(j + 38), "####0.00") & " мм"
@@ -1214,7 +1214,7 @@ titulo: '------------------------------------------
 
                         Case 23, 24
 
-                            Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Брой удароубиватели = " & Format(ee(j + 30), "##0")
+                            Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Брой удароубиватели = " & Format(ee(j + 38), "##0")
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Налягане на задействане = " & Format(ee(j + 39), "###0.00m")
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Дебит при пределно отваряне = " & Format(ee(j + 41), "##0") & " л/с"
                             Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Налягане на пределно отваряне = " & Format(ee(j + 40), "###0.00") & "m"
