@@ -122,8 +122,8 @@ Public Class Form14
             End Select
             Me.Close()
         Else
-            ' Both buttons of the box just return, so the dialog stays open with its entries.
-            MsgBox("Има непопълнени данни." & vbLf & vbCr & "Попълнете всички данни", MsgBoxStyle.OkCancel, "Некоректно")
+            ' The notice just returns, so the dialog stays open with its entries.
+            ShowMsg("Има непопълнени данни." & vbLf & vbCr & "Попълнете всички данни", ShowMsgImage.Alert, "Некоректно")
             Exit Sub
         End If
     End Sub

@@ -182,8 +182,8 @@ Friend Class Form7
             g.Clear(Color.White)
             Chart1.Printing.PrintPaint(g, New Rectangle(Point.Empty, Chart1.Size))
             Clipboard.SetImage(img)
-            MsgBox("Таблицата се откопира в Клипборда." + Chr(13) + Chr(10) + _
-            "Можете да я въведете в някой документ.", MsgBoxStyle.OkCancel)
+            ShowMsg("Таблицата се откопира в Клипборда." + Chr(13) + Chr(10) + _
+            "Можете да я въведете в някой документ.", ShowMsgImage.Info, "Копиране")
         End If
     End Sub
 

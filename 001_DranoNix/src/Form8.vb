@@ -713,6 +713,6 @@ Public Class Form8
         Next
         ' Passing True asks Windows to keep the text on the clipboard after the application exits.
         Clipboard.SetDataObject(s.ToString(), True)
-        MsgBox("Таблицата се откопира в Клипборда." + vbCrLf + "Можете да я въведете в някой документ.", MsgBoxStyle.OkCancel)
+        ShowMsg("Таблицата се откопира в Клипборда." + vbCrLf + "Можете да я въведете в някой документ.", ShowMsgImage.Info, "Копиране")
     End Sub
 End Class

@@ -1926,7 +1926,7 @@ Public Class Form9
     ''' </summary>
     Private Sub DataGridView2_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView2.CellClick
 
-        Dim ans As String
+        Dim ans As DialogResult
 
         Select Case tnudo(nodo)
             Case 9 'v9
@@ -1950,16 +1950,16 @@ Public Class Form9
                     ' Form14.
                     If CurvasWHT.Count = 0 Then
 
-                        ans = MsgBox("Няма файл с четириквадратни характеристики на помпата." & vbCrLf & vbCrLf & _
-                        "Можете да ги въведете тук или да оставите системата да използва предопределени общи характеристики." & vbCrLf & vbCrLf & _
-                         "Желаете ли системата да използва предопределени общи характеристики?", MsgBoxStyle.YesNo, "Предупреждение")
-                        If ans = vbYes Then
+                        ans = ShowMsg("Няма файл с четириквадратни характеристики на помпата." & vbCrLf & vbCrLf & _
+                        "Можете да ги въведете тук или да оставите системата да използва предопределени общи характеристики.", _
+                         "Желаете ли системата да използва предопределени общи характеристики?", ShowMsgImage.Confirm, "Предупреждение")
+                        If ans = DialogResult.Yes Then
 
                             Exit Sub
 
                         Else
 
-                            MsgBox("Трябва да въведете характеристиките в целия интервал от 0 до 2 пи.", MsgBoxStyle.OkCancel, "Предупреждение")
+                            ShowMsg("Трябва да въведете характеристиките в целия интервал от 0 до 2 пи.", ShowMsgImage.Alert, "Предупреждение")
 
                             Form14.Show()
 

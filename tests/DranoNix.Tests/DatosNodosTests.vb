@@ -179,7 +179,8 @@ Public Class DatosNodosTests
         Assert.Equal(0, f.DataGridView3.RowCount)
     End Sub
 
-    ' Type 16's last row opens Form14 on the four-quadrant curves held in CurvasWHT(0).
+    ' Type 16's last row opens Form14 on the four-quadrant curves: with none loaded, "Да" keeps the
+    ' built-in curves and "Не" asks for them; with a table in CurvasWHT(0), Form14 shows it.
     <Fact>
     Public Sub CurvasDeCuatroCuadrantesSeAbrenDesdeElTipo16()
         Dim p As Form1 = Principal()
@@ -187,15 +188,20 @@ Public Class DatosNodosTests
         Llenar(f, 16)
         Responder(Sub() f.Button2.PerformClick())
         CurvasWHT.Clear()
-        CurvasWHT.Add(New Double(,) {{0, 0, 0}, {0, 1, 1}, {Math.PI, -1, -1}})
         f = Abrir(p)
         Ir(f, 1)
         Assert.Equal(10, f.DataGridView2.RowCount)
-        GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+        Dim clic As Action = Sub() GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
             .Invoke(f.DataGridView2, {New DataGridViewCellEventArgs(1, 9)})
-        Dim l As Form14 = Global.DranoNix.My.MyProject.Forms.Form14
-        Assert.True(l.Visible)
-        Assert.Equal(Math.PI, CDbl(l.DataGridView2.Rows(1).Cells(0).Value), 5)
+        Dim fs = Global.DranoNix.My.MyProject.Forms
+        Assert.Single(Responder(clic, DialogResult.Yes))
+        Assert.False(Application.OpenForms.OfType(Of Form14)().Any())
+        Assert.Equal(2, Responder(clic, DialogResult.No).Count)
+        Assert.True(fs.Form14.Visible)
+        fs.Form14.Close()
+        CurvasWHT.Add(New Double(,) {{0, 0, 0}, {0, 1, 1}, {Math.PI, -1, -1}})
+        Assert.Empty(Responder(clic))
+        Assert.Equal(Math.PI, CDbl(fs.Form14.DataGridView2.Rows(1).Cells(0).Value), 5)
         CurvasWHT.Clear()
     End Sub
 
