@@ -91,7 +91,7 @@ Partial Class Form6
         dexpo(i) = expo
         dqdis(i) = 0
         daire(i) = 0
-        If techo > nivel Then
+        If techo <> 0 And techo > nivel Then
             ' Air at rest: its gauge head is the node head less the water level.
             daire(i) = darea(i) * (techo - nivel)
             dcte(i) = (h0 - nivel + hatm) * daire(i) ^ expo
