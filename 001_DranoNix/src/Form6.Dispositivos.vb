@@ -127,6 +127,8 @@ Partial Class Form6
     Function HCamara(ByVal i As Integer, ByVal sc As Double, ByVal sb As Double) As Double
         Dim lo, hi, q, qmin, paso, nivel, aire As Double
         Dim it As Integer
+        ' No vessel or tower area (diameter or count left at 0): nothing is stored.
+        If darea(i) = 0 Then Return sc / sb
         ' Flow that takes the level down to the bottom in this step.
         qmin = 2 * darea(i) * (dfondo(i) - dnivel(i)) / dt - dqdis(i)
         paso = Math.Abs(dqdis(i)) + 0.001
