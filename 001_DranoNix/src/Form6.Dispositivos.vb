@@ -91,7 +91,7 @@ Partial Class Form6
         dexpo(i) = expo
         dqdis(i) = 0
         daire(i) = 0
-        If techo > nivel Then
+        If techo <> 0 And techo > nivel Then
             ' Air at rest: its gauge head is the node head less the water level.
             daire(i) = darea(i) * (techo - nivel)
             dcte(i) = (h0 - nivel + hatm) * daire(i) ^ expo
@@ -127,6 +127,8 @@ Partial Class Form6
     Function HCamara(ByVal i As Integer, ByVal sc As Double, ByVal sb As Double) As Double
         Dim lo, hi, q, qmin, paso, nivel, aire As Double
         Dim it As Integer
+        ' No vessel or tower area (diameter or count left at 0): nothing is stored.
+        If darea(i) = 0 Then Return sc / sb
         ' Flow that takes the level down to the bottom in this step.
         qmin = 2 * darea(i) * (dfondo(i) - dnivel(i)) / dt - dqdis(i)
         paso = Math.Abs(dqdis(i)) + 0.001
