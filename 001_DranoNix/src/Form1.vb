@@ -1022,7 +1022,7 @@ titulo: '------------------------------------------
 
                     Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Диаметър на тръбната връзка = " & Format(ee(j + 2), "###0.00") & " мм"
                     Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Кота дъно резервоар = " & Format(ee(j + 3), "#####0.00") & " м"
-                    Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Кота работно водно ниво в резервоара = " & Format(ee(j + 13), "###0.00") & " м"
+                    Form10.TextBox1.Text += Newline & vbTab & vbTab & vbTab & vbTab & vbTab & "Кота работно водно ниво в резервоара = " & Format(ee(j + 12), "###0.00") & " м"
 
 
                 Case 4

@@ -329,7 +329,7 @@ Partial Class Form6
                     tau = (ee(j + 9 + 2 * p) + (ee(j + 11 + 2 * p) - ee(j + 9 + 2 * p)) * (t - ee(j + 8 + 2 * p)) / (ee(j + 10 + 2 * p) - ee(j + 8 + 2 * p))) / 100
                 End If
             Next
-            cd = Valvula(ee(j + 7), ee(j + 8), tau, cd)
+            cd = Valvula(Math.Max(0, ee(j + 7) - 1), ee(j + 8), tau, cd)
         End If
         Return cd * Math.Sqrt(hp - zn(i))
     End Function

@@ -205,15 +205,15 @@ Public Class DatosNodosTests
         CurvasWHT.Clear()
     End Sub
 
-    ' The report prints each pump device field from the slot its Form9 row writes.
+    ' The report prints each device field from the slot its Form9 row writes.
     <Fact>
     Public Sub InformeLeeLosCamposDeLosDispositivosDeBomba()
         Dim p As Form1 = Principal()
         Dim f As Form9 = Abrir(p)
-        Llenar(f, 20, 21, 23)
+        Llenar(f, 20, 21, 23, 3)
         Responder(Sub() f.Button2.PerformClick())
         f = Abrir(p)
-        For Each c As Integer() In {New Integer() {1, 9}, New Integer() {2, 9}, New Integer() {3, 6}}
+        For Each c As Integer() In {New Integer() {1, 9}, New Integer() {2, 9}, New Integer() {3, 6}, New Integer() {4, 3}}
             Ir(f, c(0))
             f.DataGridView2.Rows(c(1)).Cells(1).Value = CStr(10 + c(0))
             GetType(Form9).GetMethod("DataGridView2_Leave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
@@ -223,6 +223,7 @@ Public Class DatosNodosTests
         Assert.Contains("Кота дъно водна кула = " & Format(11.0F, "###0.00") & " м", texto)
         Assert.Contains("Кота работно водно ниво в резервоара = " & Format(12.0F, "####0.00") & " м", texto)
         Assert.Contains("Брой удароубиватели = 13", texto)
+        Assert.Contains("Кота работно водно ниво в резервоара = " & Format(14.0F, "###0.00") & " м", texto)
     End Sub
 
 End Class
