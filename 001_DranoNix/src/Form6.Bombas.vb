@@ -207,7 +207,7 @@ Partial Public Class Form6
                     Return 0
                 End If
             Case 16, 48
-                If AperturaBomba(i) <= 0 Then Return 0
+                If Apertura(ijoe(i) + 40, ijoe(i) + 56) <= 0 Then Return 0
         End Select
         For n = 1 To 60
             m = (lo + hi) / 2
@@ -231,29 +231,9 @@ Partial Public Class Form6
             Case 16, 48
                 ' What the valve (type ee(j + 39), 1 for the first of tvalvula) loses beyond its loss
                 ' when fully open, which the local losses hold: Valvula with no orifice after it.
-                perdida = perdida + Q * Math.Abs(Q) / Valvula(Math.Max(0, ee(j + 39) - 1), 1000 * ee(j + 38), AperturaBomba(i), Single.PositiveInfinity) ^ 2
+                perdida = perdida + Q * Math.Abs(Q) / Valvula(Math.Max(0, ee(j + 39) - 1), 1000 * ee(j + 38), Apertura(j + 40, j + 56), Single.PositiveInfinity) ^ 2
         End Select
         Return cs - bs * Q + Bomba(i, Q) - perdida - cd - bd * Q
-    End Function
-
-    ''' <summary>
-    ''' Opening (0..1) of the valve of 16 or 48 at t, by straight lines in its closure table (count
-    ''' ee(j + 40), pairs of time and opening % from ee(j + 56)); before the first time and after the
-    ''' last the nearest value holds, and with no table the valve stays open.
-    ''' </summary>
-    Private Function AperturaBomba(ByVal i As Integer) As Double
-        Dim j As Integer = ijoe(i)
-        Dim m As Integer
-        Dim n As Integer = CInt(ee(j + 40))
-
-        If n = 0 Then Return 1
-        If t <= ee(j + 56) Then Return ee(j + 57) / 100
-        For m = 1 To n - 1
-            If t <= ee(j + 56 + 2 * m) Then
-                Return (ee(j + 55 + 2 * m) + (ee(j + 57 + 2 * m) - ee(j + 55 + 2 * m)) * (t - ee(j + 54 + 2 * m)) / (ee(j + 56 + 2 * m) - ee(j + 54 + 2 * m))) / 100
-            End If
-        Next m
-        Return ee(j + 55 + 2 * n) / 100
     End Function
 
     ''' <summary>

@@ -316,20 +316,11 @@ Partial Class Form6
     ''' </summary>
     Private Function QSalidaAliviadora(ByVal i As Integer, ByVal hp As Double) As Double
         Dim j As Integer = ijoe(i)
-        Dim cd, tau As Single
-        Dim p As Integer
+        Dim cd As Single
         If tnudo(i) = 10 Or hp <= zn(i) Then Return 0
         cd = ee(j + 6) / Math.Sqrt(ee(j + 5))
         If tnudo(i) = 12 And ee(j + 9) >= 1 Then
-            ' The table as Apertura reads type 9's, four slots further on.
-            tau = ee(j + 11 + 2 * ee(j + 9)) / 100
-            If t <= ee(j + 12) Then tau = ee(j + 13) / 100
-            For p = 2 To CInt(ee(j + 9))
-                If t > ee(j + 8 + 2 * p) And t <= ee(j + 10 + 2 * p) Then
-                    tau = (ee(j + 9 + 2 * p) + (ee(j + 11 + 2 * p) - ee(j + 9 + 2 * p)) * (t - ee(j + 8 + 2 * p)) / (ee(j + 10 + 2 * p) - ee(j + 8 + 2 * p))) / 100
-                End If
-            Next
-            cd = Valvula(Math.Max(0, ee(j + 7) - 1), ee(j + 8), tau, cd)
+            cd = Valvula(Math.Max(0, ee(j + 7) - 1), ee(j + 8), Apertura(j + 9, j + 12), cd)
         End If
         Return cd * Math.Sqrt(hp - zn(i))
     End Function

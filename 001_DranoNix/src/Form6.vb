@@ -480,7 +480,7 @@ Public Class Form6
 
         Select Case tnudo(i)
             Case 9
-                cd = Valvula(Math.Max(0, ee(j + 1) - 1), ee(j + 2), Apertura(j), ee(j + 6) / Math.Sqrt(ee(j + 5)))
+                cd = Valvula(Math.Max(0, ee(j + 1) - 1), ee(j + 2), Apertura(j + 3, j + 8), ee(j + 6) / Math.Sqrt(ee(j + 5)))
             Case 40
                 If t >= ee(j + 4) Then
                     x = 1
@@ -509,20 +509,21 @@ Public Class Form6
     End Sub
 
     ''' <summary>
-    ''' Opening (0..1) of a type 9 valve at t from its table (ee(j+3) rows of time ee(j+6+2p) and
-    ''' opening % ee(j+7+2p)), straight between rows, held before the first and after the last; open
-    ''' without a table.
+    ''' Opening (0..1) at t of a valve from its Form14 table: ee(cuenta) rows of time ee(desde + 2p - 2)
+    ''' and opening % ee(desde + 2p - 1), straight between rows, held before the first and after the
+    ''' last; open without a table. Type 9 keeps its table at (j + 3, j + 8), 12 at (j + 9, j + 12),
+    ''' 16 and 48 at (j + 40, j + 56).
     ''' </summary>
-    Private Function Apertura(ByVal j As Integer) As Single
+    Private Function Apertura(ByVal cuenta As Integer, ByVal desde As Integer) As Single
         Dim p As Integer
-        If ee(j + 3) < 1 Then Return 1
-        If t <= ee(j + 8) Then Return ee(j + 9) / 100
-        For p = 2 To CInt(ee(j + 3))
-            If t <= ee(j + 6 + 2 * p) Then
-                Return (ee(j + 5 + 2 * p) + (ee(j + 7 + 2 * p) - ee(j + 5 + 2 * p)) * (t - ee(j + 4 + 2 * p)) / (ee(j + 6 + 2 * p) - ee(j + 4 + 2 * p))) / 100
+        If ee(cuenta) < 1 Then Return 1
+        If t <= ee(desde) Then Return ee(desde + 1) / 100
+        For p = 2 To CInt(ee(cuenta))
+            If t <= ee(desde + 2 * p - 2) Then
+                Return (ee(desde + 2 * p - 3) + (ee(desde + 2 * p - 1) - ee(desde + 2 * p - 3)) * (t - ee(desde + 2 * p - 4)) / (ee(desde + 2 * p - 2) - ee(desde + 2 * p - 4))) / 100
             End If
         Next
-        Return ee(j + 7 + 2 * ee(j + 3)) / 100
+        Return ee(desde + 2 * ee(cuenta) - 1) / 100
     End Function
 
     ''' <summary>
