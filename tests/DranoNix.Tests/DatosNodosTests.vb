@@ -62,8 +62,7 @@ Public Class DatosNodosTests
         For r As Integer = 0 To 5
             f.DataGridView2.Rows(r).Cells(1).Value = CStr(r + 1)
         Next
-        GetType(Form9).GetMethod("DataGridView2_Leave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
-            .Invoke(f, {Nothing, EventArgs.Empty})
+        DejarDetalles(f)
         Assert.Equal({0, 1, 2, 3, 4, 0, 0, 5, 6}, Enumerable.Range(0, 9).Select(Function(k) CInt(ee(ijoe(5) + k))).ToArray())
         Assert.Equal(55.0F, ee(ijoe(6) + 1))
     End Sub
@@ -159,8 +158,7 @@ Public Class DatosNodosTests
         Ir(f, 3)
         f.DataGridView2.Rows(0).Cells(1).Value = tvalvula(6)
         f.DataGridView2.Rows(1).Cells(1).Value = "300"
-        GetType(Form9).GetMethod("DataGridView2_Leave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
-            .Invoke(f, {Nothing, EventArgs.Empty})
+        DejarDetalles(f)
         Assert.Contains("Тип спирателен кран = Игла", Informe(p))
     End Sub
 
@@ -191,16 +189,15 @@ Public Class DatosNodosTests
         f = Abrir(p)
         Ir(f, 1)
         Assert.Equal(10, f.DataGridView2.RowCount)
-        Dim clic As Action = Sub() GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
-            .Invoke(f.DataGridView2, {New DataGridViewCellEventArgs(1, 9)})
+        Dim boton As Action = Sub() Clic(f.DataGridView2, 9)
         Dim fs = Global.DranoNix.My.MyProject.Forms
-        Assert.Single(Responder(clic, DialogResult.Yes))
+        Assert.Single(Responder(boton, DialogResult.Yes))
         Assert.False(Application.OpenForms.OfType(Of Form14)().Any())
-        Assert.Equal(2, Responder(clic, DialogResult.No).Count)
+        Assert.Equal(2, Responder(boton, DialogResult.No).Count)
         Assert.True(fs.Form14.Visible)
         fs.Form14.Close()
         CurvasWHT.Add(New Double(,) {{0, 0, 0}, {0, 1, 1}, {Math.PI, -1, -1}})
-        Assert.Empty(Responder(clic))
+        Assert.Empty(Responder(boton))
         Assert.Equal(Math.PI, CDbl(fs.Form14.DataGridView2.Rows(1).Cells(0).Value), 5)
         CurvasWHT.Clear()
     End Sub
@@ -216,8 +213,7 @@ Public Class DatosNodosTests
         For Each c As Integer() In {New Integer() {1, 9}, New Integer() {2, 9}, New Integer() {3, 6}, New Integer() {4, 3}}
             Ir(f, c(0))
             f.DataGridView2.Rows(c(1)).Cells(1).Value = CStr(10 + c(0))
-            GetType(Form9).GetMethod("DataGridView2_Leave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
-                .Invoke(f, {Nothing, EventArgs.Empty})
+            DejarDetalles(f)
         Next
         Dim texto As String = Informe(p)
         Assert.Contains("Кота дъно водна кула = " & Format(11.0F, "###0.00") & " м", texto)

@@ -52,4 +52,20 @@ Module Dialogos
         Next
     End Sub
 
+    ''' <summary>
+    ''' A click on the value cell of row fila of a grid, as the mouse gives it.
+    ''' </summary>
+    Sub Clic(ByVal g As DataGridView, ByVal fila As Integer)
+        GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+            .Invoke(g, {New DataGridViewCellEventArgs(1, fila)})
+    End Sub
+
+    ''' <summary>
+    ''' Leaving Form9's detail grid, which writes its rows into the node's block of ee.
+    ''' </summary>
+    Sub DejarDetalles(ByVal f As Form9)
+        GetType(Form9).GetMethod("DataGridView2_Leave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+            .Invoke(f, {Nothing, EventArgs.Empty})
+    End Sub
+
 End Module

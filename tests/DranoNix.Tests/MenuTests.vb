@@ -63,8 +63,7 @@ Public Class MenuTests
         v.DataGridView1.CurrentCell = v.DataGridView1.Rows(1).Cells(1)
         Assert.Equal(9, tnudo(1))
         v.DataGridView1.CurrentCell = v.DataGridView1.Rows(0).Cells(1)
-        GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
-            .Invoke(v.DataGridView2, {New DataGridViewCellEventArgs(1, 2)})
+        Clic(v.DataGridView2, 2)
         Assert.True(Global.DranoNix.My.MyProject.Forms.Form14.Visible)
     End Sub
 
