@@ -288,10 +288,8 @@ Public Class Form9
         End If
 
         ' PorTipoDeNodo only appends, so the detail rows and curve points of the previous node are
-        ' cleared first. The curve grid is unbound before its table is emptied, so that it does not
-        ' leave a cell of a row that is gone.
+        ' cleared first.
         DataGridView2.Rows.Clear()
-        DataGridView3.DataSource = Nothing
         myDataTable2.Clear()
         nodo = i
         PorTipoDeNodo(i)
@@ -1520,7 +1518,7 @@ Public Class Form9
     Private Sub DataGridView3_CurrentCellChanged(sender As Object, e As EventArgs) Handles DataGridView3.CurrentCellChanged
 
         ' This only warns. The extra points are cut to 10 when the grid is left.
-        If myDataTable2.Rows.Count > 10 Then
+        If DataGridView3.Rows.Cast(Of DataGridViewRow)().Count(Function(fila) Not fila.IsNewRow) > 10 Then
             ShowMsg("Не може да се дадат над 10 точки за помпената характеристика.", ShowMsgImage.Alert, "Грешка")
         End If
 
@@ -1538,6 +1536,12 @@ Public Class Form9
         Dim m1 As Single
         Dim rows2() As DataRow
         Dim m2 As Single
+
+        ' The points of the unbound grid (PorTipoDeNodo), without its new-row line, are the curve.
+        myDataTable2.Clear()
+        For Each fila As DataGridViewRow In DataGridView3.Rows
+            If Not fila.IsNewRow Then myDataTable2.Rows.Add(fila.Cells(0).Value, fila.Cells(1).Value, fila.Cells(2).Value)
+        Next
 
         Select Case tnudo(nodo)
 
@@ -1873,7 +1877,8 @@ Public Class Form9
 
                 End If
 
-                DataGridView3.DataSource = Nothing
+                DataGridView3.Rows.Clear()
+                DataGridView3.Columns.Clear()
                 DataGridView3.AllowUserToAddRows = True
 
                 ' A count of 0 to 2 counts as no curve: three blank rows are offered, the minimum
@@ -1893,13 +1898,18 @@ Public Class Form9
                     Next jj
                 End If
 
-                Try
-
-                    DataGridView3.DataSource = myDataTable2
-
-                Catch
-
-                End Try
+                ' Mono's DataGridView drops or splits points typed into the new-row line of a bound
+                ' grid, so the curve grid is unbound: filled here from myDataTable2 and read back
+                ' into it by DataGridView3_Leave.
+                For Each c As DataColumn In myDataTable2.Columns
+                    DataGridView3.Columns(DataGridView3.Columns.Add(c.ColumnName, c.ColumnName)).ValueType = c.DataType
+                Next
+                For Each r As DataRow In myDataTable2.Rows
+                    DataGridView3.Rows.Add(r.ItemArray)
+                Next
+                ' Rows.Add fills a row after it is added, when the first one is already current and
+                ' its editor open (EditOnEnter), so the editor is shown the value.
+                DataGridView3.RefreshEdit()
                 ' RowCount includes the new-row line, so 10 points plus that line give 11 and stop
                 ' further additions.
                 If DataGridView3.RowCount > 10 Then

@@ -162,19 +162,42 @@ Public Class DatosNodosTests
         Assert.Contains("Тип спирателен кран = Игла", Informe(p))
     End Sub
 
-    ' The pump curve grid of node 1 is emptied when another node is shown.
+    ' The curve typed as the keys give it (each value in the cell editor, the current cell moved on
+    ' as Tab moves it, the last value left in the editor, then focus to the node grid) keeps every
+    ' point, also one typed into the new-row line after the node is shown again. The curve grid is
+    ' emptied when a node without a curve is shown.
     <Fact>
-    Public Sub DeBombaAOtroNudoSinError()
+    Public Sub CurvaEscritaEnLaRejillaGuardaTodosLosPuntos()
         Dim p As Form1 = Principal()
         Dim f As Form9 = Abrir(p)
         Llenar(f, 14)
         Responder(Sub() f.Button2.PerformClick())
         f = Abrir(p)
         Ir(f, 1)
-        Assert.Equal(3, f.DataGridView3.RowCount - 1)
-        f.DataGridView3.CurrentCell = f.DataGridView3.Rows(2).Cells(1)
+        Dim g As DataGridView = f.DataGridView3
+        Assert.Equal(3, g.RowCount - 1)
+        Dim escribir As Action(Of Integer, Single()) = Sub(fila, v)
+                                                           g.Focus()
+                                                           For k As Integer = 0 To v.Length - 1
+                                                               g.CurrentCell = g.Rows(fila + k \ 3).Cells(k Mod 3)
+                                                               g.BeginEdit(True)
+                                                               g.EditingControl.Text = CStr(v(k))
+                                                           Next
+                                                       End Sub
+        escribir(0, {0, 80, 0, 200, 72, 75, 280, 65, 82, 350, 55, 78})
+        f.DataGridView1.Focus()
+        Ir(f, 9)
+        Ir(f, 1)
+        Assert.Equal(4.0F, ee(ijoe(1) + 4))
+        Assert.Equal({350.0F, 55.0F, 78.0F}, {ee(ijoe(1) + 8), ee(ijoe(1) + 18), ee(ijoe(1) + 28)})
+        escribir(4, {400, 40, 60})
+        g.CurrentCell = g.Rows(0).Cells(0)
+        f.DataGridView1.Focus()
         Ir(f, 2)
-        Assert.Equal(0, f.DataGridView3.RowCount)
+        Assert.Equal(0, g.RowCount)
+        Ir(f, 1)
+        Assert.Equal(5, g.RowCount - 1)
+        Assert.Equal(40.0F, ee(ijoe(1) + 19))
     End Sub
 
     ' Type 16's last row opens Form14 on the four-quadrant curves: with none loaded, "Да" keeps the
