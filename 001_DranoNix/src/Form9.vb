@@ -1918,7 +1918,6 @@ Public Class Form9
 
             ' Non-pump types have no curve, so the grid is emptied.
             Case Else
-                DataGridView3.DataSource = Nothing
                 DataGridView3.Rows.Clear()
                 DataGridView3.Columns.Clear()
                 DataGridView1.Refresh()
