@@ -142,7 +142,7 @@ cont33:
 
 
             Case 3
-                DataGridView2.Rows.Add("Макс. в.ниво (спрямо възела)", Format(ee(i + 17), "###0.00") & "м")     'purvonachalno sand
+                DataGridView2.Rows.Add("Мин. в.ниво (спрямо възела)", Format(ee(i + 17), "###0.00") & "м")     'purvonachalno sand
                 DataGridView2.Rows.Add("Мин в.ниво спрямо дъното на видкесела", Format(ee(i + 17) - (ee(i + 3) - zn(ii)), "###0.00") & "м")
 
 
@@ -181,8 +181,8 @@ cont33:
                 DataGridView2.Rows.Add("Мин. в.ниво (спрямо възела)", Format(ee(i + 64), "###0.00") & "м")
                 DataGridView2.Rows.Add("Макс. в.ниво спрямо дъното на кулата", Format(ee(i + 63) - (ee(i + 40) - zn(ii)), "###0.00") & "м")
                 DataGridView2.Rows.Add("Мин. в.ниво спрямо дъното на кулата", Format(ee(i + 64) - (ee(i + 40) - zn(ii)), "###0.00") & "м")
-                DataGridView2.Rows.Add("Макс. дебит изтичане от кулата", Format(-ee(i + 70) * 1000, "#####0.00") & " л/с")
-                DataGridView2.Rows.Add("Макс. дебит втичане към кулата", Format(ee(i + 69) * 1000, "#####0.00") & " л/с")
+                DataGridView2.Rows.Add("Макс. дебит втичане към кулата", Format(-ee(i + 70) * 1000, "#####0.00") & " л/с")
+                DataGridView2.Rows.Add("Макс. дебит изтичане от кулата", Format(ee(i + 69) * 1000, "#####0.00") & " л/с")
 
             Case 21
                 DataGridView2.Rows.Add("Мин. в.ниво (спрямо възела)", Format(ee(i + 64), "##0.0") & "м")

@@ -275,8 +275,9 @@ Public Class Form2
     Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles Button1.Click
         Dim i, col, cc, cman As Integer
         Detcstrmax(cstrmax, lamaxt, cman)
-        ' A value above cstrmax is rejected and the text box goes back to the current cstra.
-        If Val(TextBox1.Text) <= cstrmax Then
+        ' A value below 1 or above cstrmax is rejected and the text box goes back to the current
+        ' cstra.
+        If Val(TextBox1.Text) >= 1 And Val(TextBox1.Text) <= cstrmax Then
             cstra = Val(TextBox1.Text)
             dt = lamaxt / cstra
             cpunto = 0
@@ -302,8 +303,8 @@ Public Class Form2
                 ' ctramo 10, cpunto 2000 gives Int(49.75 + 1.5) = 51, and the loop first tries 50.
                 cstrmax = CInt(Int(cstrmax * (dimen - ctramo) / (cpunto - ctramo) + 1.5))
                 ' Each pass lowers cstrmax by one and recounts points with the same rounding until
-                ' the total fits in dimen. Only cstrmax, dt and cpunto change here; puntos and
-                ' acor, which fill the grid, keep the values computed from cstra.
+                ' the total fits in dimen. cstra then takes that cstrmax, and puntos and acor,
+                ' which fill the grid, are computed again from it.
                 Do
                     cstrmax = cstrmax - 1
                     dt = lamaxt / cstrmax
@@ -321,13 +322,20 @@ Public Class Form2
                         End If
                     Next
                 Loop Until cpunto <= dimen
+                cstra = cstrmax
+                TextBox1.Text = Str(cstra)
+                TextBox1_Click(sender, e)
             End If
             For i = 1 To ctramo
                 col = indice(i)
                 ' Rows(i - 1) relies on Load having added exactly one row per section, in order 1
                 ' to ctramo.
                 myDataTable.Rows(i - 1).Item("а модиф. (м/с)") = Format(acor(i), "N")
-                myDataTable.Rows(i - 1).Item("Разлика (%)") = Format(100 * (Math.Abs(a(col) - acor(i))) / a(col), "N")
+                If a(col) > 0 Then
+                    myDataTable.Rows(i - 1).Item("Разлика (%)") = Format(100 * (Math.Abs(a(col) - acor(i))) / a(col), "N")
+                Else
+                    myDataTable.Rows(i - 1).Item("Разлика (%)") = 0
+                End If
 
                 myDataTable.Rows(i - 1).Item("Подучастъци") = puntos(i) - 1
 

@@ -208,7 +208,7 @@ Private myDataTable As DataTable = New DataTable("TablaTramos")
         Dim cs3 As New System.Windows.Forms.DataGridTextBoxColumn
         cs3.MappingName = "Тип"
         cs3.HeaderText = "Тип "
-        cs3.Width = CInt(0.5 * (cs2.HeaderText.Length) * Me.Font.GetHeight)
+        cs3.Width = CInt(0.5 * (cs3.HeaderText.Length) * Me.Font.GetHeight)
         cs3.Alignment = System.Windows.Forms.HorizontalAlignment.Center
         ts1.GridColumnStyles.Add(cs3)
         Dim cs4 As New System.Windows.Forms.DataGridTextBoxColumn
@@ -250,6 +250,12 @@ Private myDataTable As DataTable = New DataTable("TablaTramos")
         cs7.Width = CInt(8 * Me.Font.GetHeight)
         cs7.Alignment = System.Windows.Forms.HorizontalAlignment.Center
         ts1.GridColumnStyles.Add(cs7)
+        Dim cs8 As New System.Windows.Forms.DataGridTextBoxColumn
+        cs8.MappingName = "Диаметър (мм)"
+        cs8.HeaderText = "Диаметър (мм) "
+        cs8.Width = CInt(0.5 * (cs8.HeaderText.Length) * Me.Font.GetHeight)
+        cs8.Alignment = System.Windows.Forms.HorizontalAlignment.Center
+        ts1.GridColumnStyles.Add(cs8)
         Dim cs9 As New System.Windows.Forms.DataGridTextBoxColumn
         cs9.MappingName = "Дебит (л/с)"
         cs9.HeaderText = "Дебит (л/с) "

@@ -98,8 +98,8 @@ Public Class Form6
             ijo(k + 1) = ijo(k) + puntos(k)
             limx(k) = puntos(k)
         Next
-        ' GraficarLP draws points 2..puntos of each pipe of the route.
-        limx(ctramo + 1) = 0
+        ' GraficarLP draws the route's first point, then points 2..puntos of each pipe of the route.
+        limx(ctramo + 1) = 1
         For Each k In lista
             limx(ctramo + 1) = limx(ctramo + 1) + puntos(Math.Abs(k)) - 1
         Next

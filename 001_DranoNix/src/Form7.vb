@@ -181,6 +181,7 @@ Friend Class Form7
             Dim g As Graphics = Graphics.FromImage(img)
             g.Clear(Color.White)
             Chart1.Printing.PrintPaint(g, New Rectangle(Point.Empty, Chart1.Size))
+            g.Dispose()
             Clipboard.SetImage(img)
             ShowMsg("Таблицата се откопира в Клипборда." + Chr(13) + Chr(10) + _
             "Можете да я въведете в някой документ.", ShowMsgImage.Info, "Копиране")
@@ -246,8 +247,11 @@ Friend Class Form7
                     intervx1 = 0
                     ddx = 0
                 End If
+                ' The route's first entry also draws its starting point, at x = 0. Every later point lies
+                ' one subsection of its own pipe further on.
                 If ktram > 0 Then
-                    For cuenta1 = 2 To puntos(ktram)
+                    For cuenta1 = IIf(ktram = lista.First.Value, 1, 2) To puntos(ktram)
+                        If ile > 0 Then posx = posx + intervx1
                         PEnergL(ile) = posx
                         PPiezoL(ile) = z(i + cuenta1)
                         If PPiezoL(ile) < pmin Then pmin = PPiezoL(ile)
@@ -256,11 +260,11 @@ Friend Class Form7
                         hmax(ile) = Module1.hmax(i + cuenta1)
                         ' Point 3 of that pipe gives 50 - 2.5 * 2 = 45.
                         Piso(ile) = ho(nnodo1) - ddx * (cuenta1 - 1)
-                        posx = posx + intervx1
                         ile = ile + 1
                     Next cuenta1
                 Else
-                    For cuenta1 = puntos(Math.Abs(ktram)) - 1 To 1 Step -1
+                    For cuenta1 = puntos(Math.Abs(ktram)) - IIf(ktram = lista.First.Value, 0, 1) To 1 Step -1
+                        If ile > 0 Then posx = posx + intervx1
                         PEnergL(ile) = posx
                         PPiezoL(ile) = z(i + cuenta1)
                         If PPiezoL(ile) < pmin Then pmin = PPiezoL(ile)
@@ -270,7 +274,6 @@ Friend Class Form7
                         ' nnodo1 is still the pipe's first node, so the descending count walks
                         ' Piso back toward it in step with the reversed traversal.
                         Piso(ile) = ho(nnodo1) - ddx * (cuenta1 - 1)
-                        posx = posx + intervx1
                         ile = ile + 1
                     Next cuenta1
                 End If

@@ -30,6 +30,8 @@ Public Class Form8
         ' When errores is positive, nothing is built and the grid stays empty. The ReDim above has
         ' already run by then.
         If Module1.errores > 0 Then Exit Sub
+        ' One Graphics measures every column header below and is released at the end.
+        Dim gr As Graphics = CreateGraphics()
         Dim c1, c2, cot1, cot2, tota As Single
         Dim i, isgodn, kk As Short
         Dim ii, sgodn, j, ied As Integer
@@ -50,7 +52,7 @@ Public Class Form8
         With mystylenumero
             .MappingName = "№"
             .HeaderText = "№"
-            .Width = CreateGraphics.MeasureString("123456", Font).Width
+            .Width = gr.MeasureString("123456", Font).Width
             .Alignment = HorizontalAlignment.Right
         End With
         Select Case Module1.caso
@@ -142,7 +144,7 @@ Public Class Form8
                     ' Column widths come from measuring the header text padded with underscores in
                     ' the form's font, leaving a margin around the caption. The Single result is
                     ' converted to the integer Width.
-                    .Width = CreateGraphics.MeasureString("_Време (с)_", Font).Width
+                    .Width = gr.MeasureString("_Време (с)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
                 myTableStylee.GridColumnStyles.Add(mystyletiempo)
@@ -150,7 +152,7 @@ Public Class Form8
                 With mystylehead
                     .MappingName = "Напор (м)"
                     .HeaderText = "Напор (м)"
-                    .Width = CreateGraphics.MeasureString("_Напор (м)_", Font).Width
+                    .Width = gr.MeasureString("_Напор (м)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
                 myTableStylee.GridColumnStyles.Add(mystylehead)
@@ -158,7 +160,7 @@ Public Class Form8
                 With mystyleq
                     .MappingName = "Дебит във възела (л/с)"
                     .HeaderText = "Дебит във възела (л/с)"
-                    .Width = CreateGraphics.MeasureString("_Дебит във възела (л/с)_", Font).Width
+                    .Width = gr.MeasureString("_Дебит във възела (л/с)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
                 myTableStylee.GridColumnStyles.Add(mystyleq)
@@ -168,7 +170,7 @@ Public Class Form8
                         With mystylevelocity
                             .MappingName = "Обороти/мин"
                             .HeaderText = "Обороти/мин"
-                            .Width = CreateGraphics.MeasureString("_Обороти/мин_", Font).Width
+                            .Width = gr.MeasureString("_Обороти/мин_", Font).Width
                             .Alignment = HorizontalAlignment.Center
                         End With
                         myTableStylee.GridColumnStyles.Add(mystylevelocity)
@@ -360,7 +362,7 @@ Public Class Form8
                 With mystylemetraj
                     .MappingName = "Метраж"
                     .HeaderText = "Метраж"
-                    .Width = CreateGraphics.MeasureString("_Метраж_", Font).Width
+                    .Width = gr.MeasureString("_Метраж_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
                 myTableStylese.GridColumnStyles.Add(mystylemetraj)
@@ -368,7 +370,7 @@ Public Class Form8
                 With mystylekota
                     .MappingName = "Кота"
                     .HeaderText = "Кота"
-                    .Width = CreateGraphics.MeasureString("_Кота_", Font).Width
+                    .Width = gr.MeasureString("_Кота_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
                 myTableStylese.GridColumnStyles.Add(mystylekota)
@@ -376,7 +378,7 @@ Public Class Form8
                 With mystylehomin
                     .MappingName = "Hо (м)"
                     .HeaderText = "Hо (м)"
-                    .Width = CreateGraphics.MeasureString("_Hо (м)_", Font).Width
+                    .Width = gr.MeasureString("_Hо (м)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
                 myTableStylese.GridColumnStyles.Add(mystylehomin)
@@ -384,7 +386,7 @@ Public Class Form8
                 With mystylehomax
                     .MappingName = "H макс. (м)"
                     .HeaderText = "H макс. (м)"
-                    .Width = CreateGraphics.MeasureString("_H макс. (м)_", Font).Width
+                    .Width = gr.MeasureString("_H макс. (м)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
                 myTableStylese.GridColumnStyles.Add(mystylehomax)
@@ -392,7 +394,7 @@ Public Class Form8
                 With mystylehminn
                     .MappingName = "H мин. (м)"
                     .HeaderText = "H мин. (м)"
-                    .Width = CreateGraphics.MeasureString("_H мин. (м)_", Font).Width
+                    .Width = gr.MeasureString("_H мин. (м)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
                 myTableStylese.GridColumnStyles.Add(mystylehminn)
@@ -400,7 +402,7 @@ Public Class Form8
                 With mystylevmax
                     .MappingName = "Обем на разкъсване (м3)"
                     .HeaderText = "Обем на разкъсване (м3)"
-                    .Width = CreateGraphics.MeasureString("_Обем на разкъсване (м3)_", Font).Width
+                    .Width = gr.MeasureString("_Обем на разкъсване (м3)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
                 myTableStylese.GridColumnStyles.Add(mystylevmax)
@@ -409,7 +411,7 @@ Public Class Form8
                     .MappingName = "Дебит на разкъсване (л/с)"
                     .HeaderText = "Дебит на разкъсване (л/с)"
                     .Width = 0.5 * .HeaderText.Length * Font.GetHeight
-                    .Width = CreateGraphics.MeasureString("_Дебит на разкъсване (л/с)_", Font).Width
+                    .Width = gr.MeasureString("_Дебит на разкъсване (л/с)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
                 myTableStylese.GridColumnStyles.Add(mystyleqvmax)
@@ -595,7 +597,7 @@ Public Class Form8
                 With mystylemetraj
                     .MappingName = "Метраж"
                     .HeaderText = "Метраж"
-                    .Width = CreateGraphics.MeasureString("_Метраж_", Font).Width
+                    .Width = gr.MeasureString("_Метраж_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
                 myTableStylese1.GridColumnStyles.Add(mystylemetraj)
@@ -605,7 +607,7 @@ Public Class Form8
                     .HeaderText = "Кота"
                     ' Here Кота and Ho are sized to a fixed eight-digit sample instead of their
                     ' captions.
-                    .Width = CreateGraphics.MeasureString("12345678", Font).Width
+                    .Width = gr.MeasureString("12345678", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
                 myTableStylese1.GridColumnStyles.Add(mystylekota)
@@ -613,7 +615,7 @@ Public Class Form8
                 With mystylehominn
                     .MappingName = "Hо (м)"
                     .HeaderText = "Hо (м)  "
-                    .Width = CreateGraphics.MeasureString("12345678", Font).Width
+                    .Width = gr.MeasureString("12345678", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
                 myTableStylese1.GridColumnStyles.Add(mystylehominn)
@@ -621,7 +623,7 @@ Public Class Form8
                 With mystylehmida
                     .MappingName = "H момент. (м)"
                     .HeaderText = "H момент. (м)"
-                    .Width = CreateGraphics.MeasureString("_H момент. (м)_", Font).Width
+                    .Width = gr.MeasureString("_H момент. (м)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
                 myTableStylese1.GridColumnStyles.Add(mystylehmida)
@@ -629,7 +631,7 @@ Public Class Form8
                 With mystylehmaxn
                     .MappingName = "H макс. (м)"
                     .HeaderText = "H макс. (м)"
-                    .Width = CreateGraphics.MeasureString("_H макс. (м)_", Font).Width
+                    .Width = gr.MeasureString("_H макс. (м)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
                 myTableStylese1.GridColumnStyles.Add(mystylehmaxn)
@@ -637,7 +639,7 @@ Public Class Form8
                 With mystylehminn
                     .MappingName = "H мин. (м)"
                     .HeaderText = "H мин. (м)"
-                    .Width = CreateGraphics.MeasureString("_H мин. (м)_", Font).Width
+                    .Width = gr.MeasureString("_H мин. (м)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
                 myTableStylese1.GridColumnStyles.Add(mystylehminn)
@@ -645,7 +647,7 @@ Public Class Form8
                 With mystylevmaxv
                     .MappingName = "Обем на разкъсване (м3)"
                     .HeaderText = "Обем на разкъсване (м3)"
-                    .Width = CreateGraphics.MeasureString("_Обем на разкъсване (м3)_", Font).Width
+                    .Width = gr.MeasureString("_Обем на разкъсване (м3)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
                 myTableStylese1.GridColumnStyles.Add(mystylevmaxv)
@@ -653,13 +655,14 @@ Public Class Form8
                 With mystyleqvmaxe
                     .MappingName = "Дебит на разкъсване (л/с)"
                     .HeaderText = "Дебит на разкъсване (л/с)"
-                    .Width = CreateGraphics.MeasureString("_Дебит на разкъсване (л/с)_", Font).Width
+                    .Width = gr.MeasureString("_Дебит на разкъсване (л/с)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
                 myTableStylese1.GridColumnStyles.Add(mystyleqvmaxe)
                 DataGrid1.TableStyles.Add(myTableStylese1)
                 DataGrid1.DataSource = myDataTable
         End Select
+        gr.Dispose()
     End Sub
 
     ''' <summary>

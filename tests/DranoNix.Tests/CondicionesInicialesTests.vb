@@ -53,7 +53,11 @@ Public Class CondicionesInicialesTests
         Dim f As Form1 = RedConDeposito()
         Dim total As Double = 0
         Assert.Empty(Responder(Sub() f.MenuItem12.PerformClick()))
-        Assert.Single(Application.OpenForms.OfType(Of DranoNix.Form4)())
+        Dim v As DranoNix.Form4 = Application.OpenForms.OfType(Of DranoNix.Form4)().Single()
+        ' Every column of the table has a style, so the diameters are shown.
+        Dim estilo As DataGridTableStyle = v.DataGrid1.TableStyles("TablaTramos")
+        Assert.Equal(CType(v.DataGrid1.DataSource, DataTable).Columns.Count, estilo.GridColumnStyles.Count)
+        Assert.Equal(CInt(0.5 * 4 * v.Font.GetHeight), estilo.GridColumnStyles("Тип").Width)
         For k As Integer = 1 To ctramo
             total += Manning(k)
         Next
@@ -174,6 +178,17 @@ Public Class CondicionesInicialesTests
         Assert.Equal(20, cstra)
         Assert.Equal(3500 / 420 / 20, dt, 4)
         Assert.Equal(CStr(cpunto - ctramo), v.Label5.Text)
+        ' No step at all is refused as a value above cstrmax is.
+        v.TextBox1.Text = "0"
+        v.Button1.PerformClick()
+        Assert.Equal(20, cstra)
+        Assert.Equal(Str(20), v.TextBox1.Text)
+        ' A zero-length pipe of the set without a wave speed differs by 0 %, as on loading.
+        longi(8) = 0
+        indice(8) = 0
+        v.TextBox1.Text = "20"
+        v.Button1.PerformClick()
+        Assert.Equal(0, CType(v.DataGrid1.DataSource, DataTable).Rows(7)("Разлика (%)"))
     End Sub
 
     <Fact>

@@ -77,6 +77,29 @@ Public Class DispositivosTests
         Assert.InRange(Pico(3) - hn(8), 0, 0.1 * sin)
     End Sub
 
+    ' Form13 names a result as the other types of the same kind do: the feed tank's level at
+    ' offset 17 is its lowest, and a tower's flow at offset 70 (as at 20 for type 2) runs into it.
+    <Fact>
+    Public Sub Form13NombraNivelesYDebitosComoLosDemasTipos()
+        Principal()
+        Dim f9 As New Form9
+        f9.CambiarTipoDeNodo(1, tnudo(1), 3)
+        tnudo(1) = 3
+        f9.CambiarTipoDeNodo(9, tnudo(9), 19)
+        tnudo(9) = 19
+        ee(ijoe(1) + 17) = 1.5
+        ee(ijoe(9) + 69) = 0.02
+        ee(ijoe(9) + 70) = -0.01
+        Dim v As New DranoNix.Form13
+        v.Show()
+        v.ResultadosPorTipoDeNodo(1)
+        Assert.Equal("Мин. в.ниво (спрямо възела)", v.DataGridView2.Rows(0).Cells(0).Value)
+        v.ResultadosPorTipoDeNodo(9)
+        Dim filas = v.DataGridView2.Rows.Cast(Of DataGridViewRow)().ToDictionary(Function(r) CStr(r.Cells(0).Value), Function(r) CStr(r.Cells(1).Value))
+        Assert.Equal("10.00 л/с", filas("Макс. дебит втичане към кулата"))
+        Assert.Equal("20.00 л/с", filas("Макс. дебит изтичане от кулата"))
+    End Sub
+
     <Fact>
     Public Sub AliviadorasAbrenSobreSuPresion()
         Correr(20, 100, 8, 0)

@@ -125,12 +125,14 @@ Public Class ModeladoTests
         Responder(Sub() f.MenuItem21.PerformClick())
         v = Application.OpenForms.OfType(Of Form7)().Last()
         Dim n As Integer = puntos(1) + puntos(2) - 1
-        Assert.Equal(n - 1, limx(ctramo + 1))
-        ' The route draws points 2.. of its first pipe: from node 3 down to node 1, once each.
+        Assert.Equal(n, limx(ctramo + 1))
+        ' The route is drawn from node 3 at x = 0 down to node 1, each point once.
         Dim ho As List(Of Double) = v.Chart1.Series(1).Points.y
-        Assert.Equal(n - 1, ho.Count)
-        Assert.Equal(hn(2) + (hn(3) - hn(2)) * (puntos(2) - 2) / (puntos(2) - 1), ho.First(), 3)
+        Assert.Equal(n, ho.Count)
+        Assert.Equal(hn(3), ho.First(), 3)
         Assert.Equal(hn(1), ho.Last(), 3)
+        Assert.Equal(longi(2), v.Chart1.Series(1).Points.x(puntos(2) - 1), 1)
+        Assert.Equal(longi(1) + longi(2), v.Chart1.Series(1).Points.x.Last(), 1)
         v.Button3.PerformClick()
         Dim filas As DataRowCollection = CType(Application.OpenForms.OfType(Of Form8)().Last().DataGrid1.DataSource, DataTable).Rows
         Assert.Equal(n, filas.Count)
