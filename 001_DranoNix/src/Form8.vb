@@ -673,13 +673,13 @@ Public Class Form8
         Dim j, k, nod1, nod2 As Integer
         Dim headingThree As String
         Dim s As New System.Text.StringBuilder
-        ' The heading is chosen from caso and ctramo in Module1, not from the branch that built
+        ' The heading is chosen from caso and tramoF3 in Module1, not from the branch that built
         ' the table. Both must describe the same data for the heading to match.
         Select Case caso
             Case 1, 4
                 headingThree = "Развитие на налягане и дебит във възел " + Trim(nudo(nimpi(nodoF4)))
             Case Else
-                If ctramo > 1 Then
+                If tramoF3 > ctramo Then
                     ' The sign of the first and last lista entries decides which end node names
                     ' the path. A reversed segment starts at nudos(s, 2) and ends at nudos(s, 1).
                     If lista(0) > 0 Then
@@ -694,9 +694,9 @@ Public Class Form8
                     End If
                     headingThree = "Обвивни линии по траектория между възли " + Trim(nudo(nod1)) + " и " + Trim(nudo(nod2))
                 Else
-                    ' With only one segment, the heading always names segment 1 and its two end
+                    ' A single segment: the heading names tramoF3, the one shown, and its two end
                     ' nodes.
-                    headingThree = "Обвивни линии в участък " + Trim(tramo(1)) + " (между възли " + Trim(nudo(nudos(1, 1))) + " и " + Trim(nudo(nudos(1, 2))) + ")"
+                    headingThree = "Обвивни линии в участък " + Trim(tramo(tramoF3)) + " (между възли " + Trim(nudo(nudos(tramoF3, 1))) + " и " + Trim(nudo(nudos(tramoF3, 2))) + ")"
                 End If
         End Select
         s.Append((headingThree + vbCrLf) & vbCrLf)

@@ -138,6 +138,12 @@ Public Class ModeladoTests
         Assert.Equal(n, filas.Count)
         Assert.Equal(CSng(Format(hn(3) - z(ijo(2) + puntos(2)), "N")), filas(0)("Hо (м)"))
         Assert.Equal(CSng(Format(hn(1) - z(ijo(1) + 1), "N")), filas(n - 1)("Hо (м)"))
+        ' The copied table of one pipe is headed with that pipe.
+        v.ListBox1.SelectedIndex = 1
+        GetType(ListBox).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(v.ListBox1, {EventArgs.Empty})
+        v.Button3.PerformClick()
+        Responder(Sub() Application.OpenForms.OfType(Of Form8)().Last().Button1.PerformClick())
+        Assert.StartsWith("Обвивни линии в участък 2 (между възли 2 и 3)", Clipboard.GetText())
 
         ' The report follows the reversed route from node 3, its chainage starting there.
         Responder(Sub() f.MenuItem28.PerformClick())
