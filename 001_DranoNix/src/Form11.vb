@@ -5,6 +5,7 @@ Public Class Form11
     Dim myDataTable1 As New DataTable("DatosIndices")
     Dim iprevio As Integer
     Dim ttramoprevio As Integer
+    Dim formulaprevia As String
     ''' <summary>
     ''' Builds two tables from the global arrays: one row per section (ctramo rows) and one row per
     ''' catalogue entry (cindice rows). Both are bound to the grids.
@@ -170,10 +171,21 @@ Public Class Form11
         DataGridView2.DataSource = myDataTable1
         ' Column 2 of the catalogue holds the coefficient or roughness; its header follows the
         ' chosen formula: n for Manning, roughness in mm for Darcy-Weisbach, C for Hazen-Williams.
-        DataGridView2.Columns(2).HeaderText = "n"
-        ' Setting Checked in code raises no Click event, so formula keeps its current value even
-        ' though Manning is shown as selected.
-        RadioButton1.Checked = True
+        ' The formula in use is shown (any other than "H" or "M" is Darcy-Weisbach, as in
+        ' PerdidaTramo) and kept for Cancel. Setting Checked in code raises no Click event, so
+        ' formula keeps its current value.
+        formulaprevia = formula
+        Select Case formula
+            Case "H"
+                DataGridView2.Columns(2).HeaderText = "C"
+                RadioButton3.Checked = True
+            Case "M"
+                DataGridView2.Columns(2).HeaderText = "n"
+                RadioButton1.Checked = True
+            Case Else
+                DataGridView2.Columns(2).HeaderText = "Грапавина(mm)"
+                RadioButton2.Checked = True
+        End Select
         DataGridView2.AutoResizeColumns()
         DataGridView2.Columns(0).DefaultCellStyle.Alignment = DataGridViewContentAlignment.TopRight
         DataGridView2.Columns(1).DefaultCellStyle.Alignment = DataGridViewContentAlignment.TopRight
@@ -212,13 +224,14 @@ Public Class Form11
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        ' Cancel does not reset formula, so a formula chosen with a radio button stays in effect
-        ' after Cancel.
+        ' Cancel puts back the formula the form opened with, so a formula chosen with a radio
+        ' button is dropped.
+        formula = formulaprevia
         Me.Close()
     End Sub
 
     Private Sub RadioButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton1.Click
-        ' formula is set at the click itself, before OK or Cancel is pressed.
+        ' formula is set at the click itself, before OK or Cancel is pressed; Cancel puts it back.
         formula = "M"
         DataGridView2.Columns(2).HeaderText = "n"
         DataGridView2.AutoResizeColumns()
@@ -249,29 +262,28 @@ Public Class Form11
         Dim iactua As Short = DataGridView1.CurrentCellAddress.Y + 1
         If iactua <= 0 Then Exit Sub
         Dim jactua As Short = DataGridView1.CurrentCellAddress.X
-        ' Copies the type from the "Тип" cell of the newly current row into TTRAMO on every
-        ' current-cell change, so a typed type reaches the array as soon as the user leaves or
-        ' enters any cell of that row.
-        TTRAMO(iactua) = DataGridView1.Rows(iactua - 1).Cells(4).Value
+        ' Reads the type in the "Тип" cell of the newly current row only to show its description:
+        ' TTRAMO is not written, as OK takes no pipe change. An empty cell counts as no type.
+        Dim ttipo As Integer = If(IsDBNull(DataGridView1.Rows(iactua - 1).Cells(4).Value), -1, DataGridView1.Rows(iactua - 1).Cells(4).Value)
         ' The description cell is made writable only long enough to set it from desct, then locked
         ' again, so the user never edits it directly. Types outside 0 to 7 leave the description
         ' and column 6 header as they were.
-        Select Case TTRAMO(iactua)
+        Select Case ttipo
             Case 0
                 DataGridView1.Rows(iactua - 1).Cells("Описание").ReadOnly = False
-                DataGridView1.Rows(iactua - 1).Cells("Описание").Value = desct(TTRAMO(iactua))
+                DataGridView1.Rows(iactua - 1).Cells("Описание").Value = desct(ttipo)
                 DataGridView1.Rows(iactua - 1).Cells("Описание").ReadOnly = True
                 ' Column 6 holds the length; its header changes with the type of the current row,
                 ' and for type 1 the same column is labelled as a diameter number.
                 DataGridView1.Columns(6).HeaderText = "Дължина (м)"
             Case 1
                 DataGridView1.Rows(iactua - 1).Cells("Описание").ReadOnly = False
-                DataGridView1.Rows(iactua - 1).Cells("Описание").Value = desct(TTRAMO(iactua))
+                DataGridView1.Rows(iactua - 1).Cells("Описание").Value = desct(ttipo)
                 DataGridView1.Rows(iactua - 1).Cells("Описание").ReadOnly = True
                 DataGridView1.Columns(6).HeaderText = "№ на диаметър обратно течение"
             Case 2 To 7
                 DataGridView1.Rows(iactua - 1).Cells("Описание").ReadOnly = False
-                DataGridView1.Rows(iactua - 1).Cells("Описание").Value = desct(TTRAMO(iactua))
+                DataGridView1.Rows(iactua - 1).Cells("Описание").Value = desct(ttipo)
                 DataGridView1.Rows(iactua - 1).Cells("Описание").ReadOnly = True
                 DataGridView1.Columns(6).HeaderText = ""
         End Select

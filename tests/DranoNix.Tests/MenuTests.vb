@@ -81,4 +81,33 @@ Public Class MenuTests
         Assert.Equal("M", formula)
     End Sub
 
+    ' The form shows the formula in use, and Cancel drops the one chosen.
+    <Fact>
+    Public Sub DatosDeTramosCancelarDejaLaFormula()
+        Dim f As Form1 = Principal()
+        formula = "H"
+        f.MenuItem9.PerformClick()
+        Dim v As Form11 = Application.OpenForms.OfType(Of Form11)().Single()
+        Assert.True(v.RadioButton3.Checked)
+        Assert.Equal("C", v.DataGridView2.Columns(2).HeaderText)
+        v.RadioButton2.PerformClick()
+        v.Button2.PerformClick()
+        Assert.Equal("H", formula)
+    End Sub
+
+    ' A type typed into the pipe grid is only shown, and an emptied type cell is passed over.
+    <Fact>
+    Public Sub DatosDeTramosNoGuardanElTipoEscrito()
+        Dim f As Form1 = Principal()
+        f.MenuItem9.PerformClick()
+        Dim v As Form11 = Application.OpenForms.OfType(Of Form11)().Single()
+        v.DataGridView1.Rows(1).Cells(4).Value = 3
+        v.DataGridView1.Rows(2).Cells(4).Value = DBNull.Value
+        v.DataGridView1.CurrentCell = v.DataGridView1.Rows(1).Cells(1)
+        Assert.Equal(desct(3), v.DataGridView1.Rows(1).Cells(5).Value)
+        v.DataGridView1.CurrentCell = v.DataGridView1.Rows(2).Cells(1)
+        v.Button2.PerformClick()
+        Assert.Equal(0, TTRAMO(2))
+    End Sub
+
 End Class
