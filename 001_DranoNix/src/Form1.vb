@@ -947,14 +947,14 @@ titulo: '------------------------------------------
         ncserv = 0
 
         ' The count in the header comes from this type list, which is kept apart from the Select
-        ' Case below. Adding a type to one does not add it to the other.
+        ' Case below but lists the same types. Adding a type to one does not add it to the other.
         For i = 1 To cnudo
             Select Case tnudo(i)
-                Case 1, 2, 3, 4, 5, 6, _
+                Case 1, 2, 3, 4, 5, 6, 9, _
                     10, 11, 12, _
                     13, 14, 15, 16, 17, 18, 19, 20, 21, _
-                        22, 23, 24, _
-                            26, 27
+                        22, 23, 24, 32, 48, _
+                            25, 26, 27
 
                     ncserv = ncserv + 1
             End Select

@@ -34,23 +34,22 @@ Public Class Form14
             Ind_dat_val_nud_ini = ijoe(nodo)
             Select Case tnudo(nodo)
                 Case 9
-                    ' The count is written before the pairs. If a cell is not a number,
-                    ' Convert.ToSingle throws partway through, which leaves the new count and only
-                    ' the earlier pairs in ee.
+                    ' The count is written before the pairs. Val reads the period that Load's Str
+                    ' writes in any culture, and a cell that is not a number as 0.
                     ee(Ind_dat_val_nud_ini + 3) = conta - 1
                     For j = 1 To conta - 1
                         ' Pair j goes to base + 6 + 2j and the slot after it, so row 1 lands at +8
                         ' and +9 and row 2 at +10 and +11. Load reads the same offsets, so both
                         ' places must change together.
-                        ee(Ind_dat_val_nud_ini + 6 + j * 2) = Convert.ToSingle(DataGridView2.Rows(j - 1).Cells(0).Value)
-                        ee(Ind_dat_val_nud_ini + 7 + j * 2) = Convert.ToSingle(DataGridView2.Rows(j - 1).Cells(1).Value)
+                        ee(Ind_dat_val_nud_ini + 6 + j * 2) = Val(DataGridView2.Rows(j - 1).Cells(0).Value)
+                        ee(Ind_dat_val_nud_ini + 7 + j * 2) = Val(DataGridView2.Rows(j - 1).Cells(1).Value)
                     Next
                 Case 12
                     ' The count is at +9, and row 1 goes to +12 and +13.
                     ee(Ind_dat_val_nud_ini + 9) = conta - 1
                     For j = 1 To conta - 1
-                        ee(Ind_dat_val_nud_ini + 10 + j * 2) = Convert.ToSingle(DataGridView2.Rows(j - 1).Cells(0).Value)
-                        ee(Ind_dat_val_nud_ini + 11 + j * 2) = Convert.ToSingle(DataGridView2.Rows(j - 1).Cells(1).Value)
+                        ee(Ind_dat_val_nud_ini + 10 + j * 2) = Val(DataGridView2.Rows(j - 1).Cells(0).Value)
+                        ee(Ind_dat_val_nud_ini + 11 + j * 2) = Val(DataGridView2.Rows(j - 1).Cells(1).Value)
                     Next
 
                 Case 16 ' valvula de seguridad
@@ -62,8 +61,8 @@ Public Class Form14
                             ' same offsets under RowIndex 7.
                             ee(Ind_dat_val_nud_ini + 40) = conta - 1
                             For j = 1 To conta - 1
-                                ee(Ind_dat_val_nud_ini + 54 + j * 2) = Convert.ToSingle(DataGridView2.Rows(j - 1).Cells(0).Value)
-                                ee(Ind_dat_val_nud_ini + 55 + j * 2) = Convert.ToSingle(DataGridView2.Rows(j - 1).Cells(1).Value)
+                                ee(Ind_dat_val_nud_ini + 54 + j * 2) = Val(DataGridView2.Rows(j - 1).Cells(0).Value)
+                                ee(Ind_dat_val_nud_ini + 55 + j * 2) = Val(DataGridView2.Rows(j - 1).Cells(1).Value)
                             Next
                         Case 9
                             ' para el caso de valvula de seguridad tipo ley de inicio de apertura/cierre. válvulas TIPO B
@@ -76,9 +75,9 @@ Public Class Form14
                                 For i = 1 To DataGridView2.Rows.Count - 1
                                     ' la primera fila la guardamos en la posición 0
                                     '  de la matriz, que esta reservada para esta tabla
-                                    PDC(i, 0) = Convert.ToDouble(DataGridView2.Rows(i - 1).Cells(0).Value)
-                                    PDC(i, 1) = Convert.ToDouble(DataGridView2.Rows(i - 1).Cells(1).Value)
-                                    PDC(i, 2) = Convert.ToDouble(DataGridView2.Rows(i - 1).Cells(2).Value)
+                                    PDC(i, 0) = Val(DataGridView2.Rows(i - 1).Cells(0).Value)
+                                    PDC(i, 1) = Val(DataGridView2.Rows(i - 1).Cells(1).Value)
+                                    PDC(i, 2) = Val(DataGridView2.Rows(i - 1).Cells(2).Value)
                                 Next
                                 ' The table always goes into slot 0 of CurvasWHT and replaces
                                 ' whatever it held, whichever node is selected.
@@ -96,8 +95,8 @@ Public Class Form14
 
                             ee(Ind_dat_val_nud_ini + 40) = conta - 1
                             For j = 1 To conta - 1
-                                ee(Ind_dat_val_nud_ini + 54 + j * 2) = Convert.ToSingle(DataGridView2.Rows(j - 1).Cells(0).Value)
-                                ee(Ind_dat_val_nud_ini + 55 + j * 2) = Convert.ToSingle(DataGridView2.Rows(j - 1).Cells(1).Value)
+                                ee(Ind_dat_val_nud_ini + 54 + j * 2) = Val(DataGridView2.Rows(j - 1).Cells(0).Value)
+                                ee(Ind_dat_val_nud_ini + 55 + j * 2) = Val(DataGridView2.Rows(j - 1).Cells(1).Value)
                             Next
                         Case 8
                             ' para el caso de valvula de seguridad tipo ley de inicio de apertura/cierre. válvulas TIPO B
@@ -107,9 +106,9 @@ Public Class Form14
                                 For i = 1 To DataGridView2.Rows.Count - 1
                                     ' la primera fila la guardamos en la posición 0
                                     '  de la matriz, que esta reservada para esta tabla
-                                    PDC(i, 0) = Convert.ToDouble(DataGridView2.Rows(i - 1).Cells(0).Value)
-                                    PDC(i, 1) = Convert.ToDouble(DataGridView2.Rows(i - 1).Cells(1).Value)
-                                    PDC(i, 2) = Convert.ToDouble(DataGridView2.Rows(i - 1).Cells(2).Value)
+                                    PDC(i, 0) = Val(DataGridView2.Rows(i - 1).Cells(0).Value)
+                                    PDC(i, 1) = Val(DataGridView2.Rows(i - 1).Cells(1).Value)
+                                    PDC(i, 2) = Val(DataGridView2.Rows(i - 1).Cells(2).Value)
                                 Next
                                 If CurvasWHT.Count = 0 Then
                                     CurvasWHT.Add(PDC)
@@ -150,7 +149,7 @@ Public Class Form14
                 DataGridView2.Columns(0).SortMode = DataGridViewColumnSortMode.NotSortable
                 DataGridView2.Columns(1).SortMode = DataGridViewColumnSortMode.NotSortable
                 ' A stored count of 0 adds no rows. Str puts a leading space before non-negative
-                ' numbers and always uses a period as the decimal separator.
+                ' numbers and always uses a period as the decimal separator, as Val in OK reads.
                 For i = 1 To ee(ijoe(nodo) + 3)
                     DataGridView2.Rows.Add(Str(ee(Ind_dat_val_nud_ini + 6 + 2 * i)), Str(ee(Ind_dat_val_nud_ini + 7 + 2 * i)))
                 Next

@@ -258,15 +258,15 @@ Public Class Form9
         If jprevio = 2 Then
             If Not IsDBNull(DataGridView1.Rows(iprevio - 1).Cells(2).Value) Then
                 Select Case DataGridView1.Rows(iprevio - 1).Cells(2).Value
-                    ' Types 28 to 31, 33, 36 to 47 and those above 48 are ignored here. tnudo
-                    ' stays unchanged while the cell keeps the typed number.
+                    ' Types 28 to 31, 33, 36 to 39, 41 to 47, those above 48 and those below 0
+                    ' are ignored here. tnudo stays unchanged while the cell keeps the typed number.
                     Case 28 To 31, 33
 
-                    Case 36 To 40
+                    Case 36 To 39
 
                     Case 41 To 47
 
-                    Case Is > 48
+                    Case Is > 48, Is < 0
 
                     Case Else
                         tnudo(iprevio) = DataGridView1.Rows(iprevio - 1).Cells(2).Value
@@ -1302,7 +1302,7 @@ Public Class Form9
             Case 0, 28, 29, 30, 31, 33
 
             Case 7
-                ee(ijoe(nodo) + 1) = Convert.ToSingle(DataGridView2.Rows(0).Cells(1).Value)
+                ee(ijoe(nodo) + 1) = Val(DataGridView2.Rows(0).Cells(1).Value)
 
             Case 9
 
@@ -1314,11 +1314,11 @@ Public Class Form9
                         Exit For
                     End If
                 Next i
-                ee(ijoe(nodo) + nfe(tnudo(nodo), 2)) = Convert.ToSingle(DataGridView2.Rows(1).Cells(1).Value)
+                ee(ijoe(nodo) + nfe(tnudo(nodo), 2)) = Val(DataGridView2.Rows(1).Cells(1).Value)
 
             Case 12
                 For i = 1 To 4
-                    ee(ijoe(nodo) + nfe(tnudo(nodo), i)) = Convert.ToSingle(DataGridView2.Rows(i - 1).Cells(1).Value)
+                    ee(ijoe(nodo) + nfe(tnudo(nodo), i)) = Val(DataGridView2.Rows(i - 1).Cells(1).Value)
                 Next i
 
                 For i = 1 To 7
@@ -1330,30 +1330,30 @@ Public Class Form9
                 ' Row 7 is the closing-diagram button, so the loop stops one short of cden and
                 ' reads only row 6, which is field 8.
                 For i = 6 To cden(tnudo(nodo)) - 1
-                    ee(ijoe(nodo) + nfe(tnudo(nodo), i)) = Convert.ToSingle(DataGridView2.Rows(i - 1).Cells(1).Value)
+                    ee(ijoe(nodo) + nfe(tnudo(nodo), i)) = Val(DataGridView2.Rows(i - 1).Cells(1).Value)
                 Next i
 
             Case 13 To 24, 32, 48
 
-                ee(ijoe(nodo) + 1) = Convert.ToSingle(DataGridView2.Rows(0).Cells(1).Value)
-                ee(ijoe(nodo) + 2) = Convert.ToSingle(DataGridView2.Rows(1).Cells(1).Value)
-                ee(ijoe(nodo) + 3) = Convert.ToSingle(DataGridView2.Rows(2).Cells(1).Value)
+                ee(ijoe(nodo) + 1) = Val(DataGridView2.Rows(0).Cells(1).Value)
+                ee(ijoe(nodo) + 2) = Val(DataGridView2.Rows(1).Cells(1).Value)
+                ee(ijoe(nodo) + 3) = Val(DataGridView2.Rows(2).Cells(1).Value)
                 ' Rows 4 and 5 go to fields 35 and 36, just past the curve block at 4 to 34.
-                ee(ijoe(nodo) + 35) = Convert.ToSingle(DataGridView2.Rows(3).Cells(1).Value)
-                ee(ijoe(nodo) + 36) = Convert.ToSingle(DataGridView2.Rows(4).Cells(1).Value)
+                ee(ijoe(nodo) + 35) = Val(DataGridView2.Rows(3).Cells(1).Value)
+                ee(ijoe(nodo) + 36) = Val(DataGridView2.Rows(4).Cells(1).Value)
                 Select Case tnudo(nodo)
 
                     Case 13, 14
 
-                        ee(ijoe(nodo) + 37) = Convert.ToSingle(DataGridView2.Rows(5).Cells(1).Value)
+                        ee(ijoe(nodo) + 37) = Val(DataGridView2.Rows(5).Cells(1).Value)
 
                     Case 15
-                        ee(ijoe(nodo) + 37) = Convert.ToSingle(DataGridView2.Rows(5).Cells(1).Value)
-                        ee(ijoe(nodo) + 38) = Convert.ToSingle(DataGridView2.Rows(6).Cells(1).Value)
+                        ee(ijoe(nodo) + 37) = Val(DataGridView2.Rows(5).Cells(1).Value)
+                        ee(ijoe(nodo) + 38) = Val(DataGridView2.Rows(6).Cells(1).Value)
 
                     Case 16
-                        ee(ijoe(nodo) + 37) = Convert.ToSingle(DataGridView2.Rows(5).Cells(1).Value)
-                        ee(ijoe(nodo) + 38) = Convert.ToSingle(DataGridView2.Rows(6).Cells(1).Value)
+                        ee(ijoe(nodo) + 37) = Val(DataGridView2.Rows(5).Cells(1).Value)
+                        ee(ijoe(nodo) + 38) = Val(DataGridView2.Rows(6).Cells(1).Value)
                         For i = 1 To 7
                             If DataGridView2.Rows(7).Cells(1).Value = tvalvula(i - 1) Then
                                 ee(ijoe(nodo) + 39) = i
@@ -1363,55 +1363,55 @@ Public Class Form9
 
                     Case 17, 18
 
-                        ee(ijoe(nodo) + 37) = Convert.ToSingle(DataGridView2.Rows(5).Cells(1).Value)
-                        ee(ijoe(nodo) + 68) = Convert.ToSingle(DataGridView2.Rows(6).Cells(1).Value)
-                        ee(ijoe(nodo) + 38) = Convert.ToSingle(DataGridView2.Rows(7).Cells(1).Value)
-                        ee(ijoe(nodo) + 39) = Convert.ToSingle(DataGridView2.Rows(8).Cells(1).Value)
-                        ee(ijoe(nodo) + 71) = Convert.ToSingle(DataGridView2.Rows(9).Cells(1).Value)
+                        ee(ijoe(nodo) + 37) = Val(DataGridView2.Rows(5).Cells(1).Value)
+                        ee(ijoe(nodo) + 68) = Val(DataGridView2.Rows(6).Cells(1).Value)
+                        ee(ijoe(nodo) + 38) = Val(DataGridView2.Rows(7).Cells(1).Value)
+                        ee(ijoe(nodo) + 39) = Val(DataGridView2.Rows(8).Cells(1).Value)
+                        ee(ijoe(nodo) + 71) = Val(DataGridView2.Rows(9).Cells(1).Value)
                         ' Rows 11 to 16 map to fields 40 to 45 (i + 29).
                         For i = 11 To 16
-                            ee(ijoe(nodo) + i + 29) = Convert.ToSingle(DataGridView2.Rows(i - 1).Cells(1).Value)
+                            ee(ijoe(nodo) + i + 29) = Val(DataGridView2.Rows(i - 1).Cells(1).Value)
                         Next i
                     Case 19, 20
 
-                        ee(ijoe(nodo) + 37) = Convert.ToSingle(DataGridView2.Rows(5).Cells(1).Value)
+                        ee(ijoe(nodo) + 37) = Val(DataGridView2.Rows(5).Cells(1).Value)
                         ' Rows(i) is zero-based here: rows 6 and 7 give fields 38 and 39, and rows
                         ' 9 to 11 below give fields 41 to 43.
                         For i = 6 To 7
-                            ee(ijoe(nodo) + i + 32) = Convert.ToSingle(DataGridView2.Rows(i).Cells(1).Value)
+                            ee(ijoe(nodo) + i + 32) = Val(DataGridView2.Rows(i).Cells(1).Value)
                         Next i
 
-                        ee(ijoe(nodo) + 71) = Convert.ToSingle(DataGridView2.Rows(8).Cells(1).Value)
+                        ee(ijoe(nodo) + 71) = Val(DataGridView2.Rows(8).Cells(1).Value)
                         For i = 9 To 11
-                            ee(ijoe(nodo) + i + 32) = Convert.ToSingle(DataGridView2.Rows(i).Cells(1).Value)
+                            ee(ijoe(nodo) + i + 32) = Val(DataGridView2.Rows(i).Cells(1).Value)
                         Next i
 
                     Case 21
 
-                        ee(ijoe(nodo) + 37) = Convert.ToSingle(DataGridView2.Rows(5).Cells(1).Value)
+                        ee(ijoe(nodo) + 37) = Val(DataGridView2.Rows(5).Cells(1).Value)
                         For i = 7 To 10
                             nfe(21, i) = i + 31
-                            ee(ijoe(nodo) + i + 31) = Convert.ToSingle(DataGridView2.Rows(i - 1).Cells(1).Value)
+                            ee(ijoe(nodo) + i + 31) = Val(DataGridView2.Rows(i - 1).Cells(1).Value)
                         Next i
 
 
                     Case 22
 
-                        ee(ijoe(nodo) + 37) = Convert.ToSingle(DataGridView2.Rows(5).Cells(1).Value)
+                        ee(ijoe(nodo) + 37) = Val(DataGridView2.Rows(5).Cells(1).Value)
                         For i = 7 To 12
-                            ee(ijoe(nodo) + i + 31) = Convert.ToSingle(DataGridView2.Rows(i - 1).Cells(1).Value)
+                            ee(ijoe(nodo) + i + 31) = Val(DataGridView2.Rows(i - 1).Cells(1).Value)
                         Next i
 
                     Case 23, 24
-                        ee(ijoe(nodo) + 37) = Convert.ToSingle(DataGridView2.Rows(5).Cells(1).Value)
+                        ee(ijoe(nodo) + 37) = Val(DataGridView2.Rows(5).Cells(1).Value)
                         For i = 7 To 10
-                            ee(ijoe(nodo) + i + 31) = Convert.ToSingle(DataGridView2.Rows(i - 1).Cells(1).Value)
+                            ee(ijoe(nodo) + i + 31) = Val(DataGridView2.Rows(i - 1).Cells(1).Value)
                         Next i
 
                     Case 48
                         ' Type 48 has no field 37. Its row 6 is field 38, and its combo in row 7
                         ' is field 39.
-                        ee(ijoe(nodo) + 38) = Convert.ToSingle(DataGridView2.Rows(5).Cells(1).Value)
+                        ee(ijoe(nodo) + 38) = Val(DataGridView2.Rows(5).Cells(1).Value)
                         For i = 1 To 7
                             If DataGridView2.Rows(6).Cells(1).Value = tvalvula(i - 1) Then
                                 ee(ijoe(nodo) + 39) = i
@@ -1505,7 +1505,7 @@ Public Class Form9
             Case Else
                 ' For every row cden lists, row j - 1 goes to field nfe(type, j).
                 For j = 1 To cden(tnudo(nodo))
-                    ee(ijoe(nodo) + nfe(tnudo(nodo), j)) = Convert.ToSingle(DataGridView2.Rows(j - 1).Cells(1).Value)
+                    ee(ijoe(nodo) + nfe(tnudo(nodo), j)) = Val(DataGridView2.Rows(j - 1).Cells(1).Value)
                 Next j
         End Select
         ' HuboCambios is set on every leave, even without an edit.
@@ -1812,7 +1812,8 @@ Public Class Form9
 
         For jj = 1 To cden(tnudo(i))
             ' Str writes a period as the decimal separator and a leading space for non-negative
-            ' values. Grid row jj - 1 holds nfe row jj, which the Leave handler relies on.
+            ' values, whatever the culture, as Val in the Leave handler reads it back. Grid row
+            ' jj - 1 holds nfe row jj, which the Leave handler relies on.
             DataGridView2.Rows.Add(Texto(tnudo(i), jj), Str(ee(j + nfe(tnudo(i), jj))))
         Next jj
 
@@ -1847,9 +1848,9 @@ Public Class Form9
                 If tnudo(i) = 16 Then
                     DataGridView2.Rows(7).Cells(1) = cb
 
-                    ' Type 16 accepts only indices 1 to 6 here. Anything else shows the first
-                    ' valve type.
-                    If ((ee(j + 39) > 0) And (ee(j + 39) < 7)) Then
+                    ' Type 16 accepts the indices 1 to 7 of tvalvula here. Anything else shows
+                    ' the first valve type.
+                    If ((ee(j + 39) > 0) And (ee(j + 39) < 8)) Then
                         cb.Value = tvalvula(ee(j + 39) - 1)
                     Else
                         cb.Value = tvalvula(0)

@@ -88,6 +88,22 @@ Public Class DatosNodosTests
         Next
     End Sub
 
+    ' A type typed into the grid takes effect on the next cell as OK takes it: 40 is applied, a
+    ' negative type is ignored.
+    <Fact>
+    Public Sub TipoEscritoEnLaRejillaSigueLasReglasDeOK()
+        Dim p As Form1 = Principal()
+        Dim f As Form9 = Abrir(p)
+        For Each t As Integer In {40, -1}
+            f.DataGridView1.CurrentCell = f.DataGridView1.Rows(2).Cells(2)
+            f.DataGridView1.CurrentCell.Value = t
+            Ir(f, 3)
+        Next
+        Assert.Equal(40, tnudo(3))
+        Assert.Equal(8, ijoe(4) - ijoe(3))
+        Assert.Equal(6, f.DataGridView2.RowCount)
+    End Sub
+
     ' Closure law of node 4 kept through 9 -> 12 -> 9 while node 5's law stays untouched.
     <Fact>
     Public Sub ЗаконЗаЗатварянеОставаПриСмянаНаТипа()
@@ -126,6 +142,35 @@ Public Class DatosNodosTests
         Assert.Equal(antes, Informe(p))
     End Sub
 
+    ' With a comma decimal separator, the values Form9 and Form14 show with a period (Str) are read
+    ' back unchanged, and a cell that is not a number does not stop Form14's OK halfway.
+    <Fact>
+    Public Sub ValoresConPuntoSeLeenEnCualquierCultura()
+        Dim p As Form1 = Principal()
+        Dim f As Form9 = Abrir(p)
+        Llenar(f, 0, 0, 0, 9)
+        Responder(Sub() f.Button2.PerformClick())
+        Dim j As Integer = ijoe(4)
+        ee(j + 2) = 532.6
+        ee(j + 3) = 1
+        ee(j + 8) = 1.5
+        ee(j + 9) = 50
+        Dim cultura As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("bg-BG")
+        Try
+            f = Abrir(p)
+            Ir(f, 4)
+            DejarDetalles(f)
+            Dim l As New Form14
+            l.Show()
+            l.DataGridView2.Rows.Add("абв", "0")
+            l.Button2.PerformClick()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = cultura
+        End Try
+        Assert.Equal({532.6F, 2, 1.5F, 50, 0, 0}, {ee(j + 2), ee(j + 3), ee(j + 8), ee(j + 9), ee(j + 10), ee(j + 11)})
+    End Sub
+
     ' A growing block starts its new fields at zero, and later nodes keep their values.
     <Fact>
     Public Sub РастящБлокНеКопираЧуждиПолета()
@@ -159,7 +204,27 @@ Public Class DatosNodosTests
         f.DataGridView2.Rows(0).Cells(1).Value = tvalvula(6)
         f.DataGridView2.Rows(1).Cells(1).Value = "300"
         DejarDetalles(f)
-        Assert.Contains("Тип спирателен кран = Игла", Informe(p))
+        Dim texto As String = Informe(p)
+        Assert.Contains("Тип спирателен кран = Игла", texto)
+        Assert.Contains("БРОЙ СПЕЦИАЛНИ ВЪЗЛИ 1", texto)
+    End Sub
+
+    ' Type 16 shows its seventh valve type (Игла) again, so leaving the grid keeps it.
+    <Fact>
+    Public Sub Tipo16MuestraElSeptimoTipoDeValvula()
+        Dim p As Form1 = Principal()
+        Dim f As Form9 = Abrir(p)
+        Llenar(f, 16)
+        Responder(Sub() f.Button2.PerformClick())
+        f = Abrir(p)
+        Ir(f, 1)
+        f.DataGridView2.Rows(7).Cells(1).Value = tvalvula(6)
+        DejarDetalles(f)
+        Ir(f, 2)
+        Ir(f, 1)
+        Assert.Equal(tvalvula(6), f.DataGridView2.Rows(7).Cells(1).Value)
+        DejarDetalles(f)
+        Assert.Equal(7.0F, ee(ijoe(1) + 39))
     End Sub
 
     ' The curve typed as the keys give it (each value in the cell editor, the current cell moved on
