@@ -199,7 +199,6 @@ Public Class Form8
         Dim roc, wtsum, ra As Single
         Dim sdiag(cnudo) As Single
         ReDim rhs(cnudo)
-        ReDim QDISTR(ctramo)
         Dim senv(envsze + 1) As Single
         Dim vol, AporteAlturas As Single
         Dim iend, lookc, lookr, row, posit As Integer
@@ -250,6 +249,7 @@ Public Class Form8
                     ValorCaudal = ee(lkndep + 36)
                     rhs(lookc) = rhs(lookc) - ValorCaudal
                     rhs(lookr) = rhs(lookr) + ValorCaudal
+                    ra = 0
 
                 Case 7
                     ' Valvula de resistencia cinética
@@ -1202,7 +1202,7 @@ Public Class Form8
                     ' calcula la derivada del caudal respecto de la altura
                     caudal = ra * Math.Abs(dq) ^ (1 / p)
                     urhs = p / ra ^ p * caudal ^ (p - 1) + h2(iv)  ' urhs = derivada en modulo del caudal
-                    dqdh = p / urhs
+                    If ra = 0 Then dqdh = 0 Else dqdh = p / urhs
 
 Goven:
                     ' Each link adds its slope of flow against head, dqdh/p = 1/urhs, to both end
@@ -1239,7 +1239,7 @@ Goven:
                             If dhq > 0 Then
                                 r = Math.Sqrt(dhq)
                             Else
-                                row = invp(1)
+                                row = invp(iperm)
                                 sdiag(row) = sdiag(row) + 0.004
                                 Continue For
                             End If
@@ -1315,7 +1315,7 @@ Goven:
                             If dhq > 0 Then
                                 r = Math.Sqrt(dhq)
                             Else
-                                row = invp(1)
+                                row = invp(iperm)
                                 sdiag(row) = sdiag(row) + 0.004
                                 Continue For
                             End If
@@ -1849,8 +1849,9 @@ Convergido:
     Public Sub esfct(ByVal cnudo As Integer, ByVal xenv() As Integer, ByVal env() As Single, ByVal diag() As Single, ByRef iflag As Short)
         Dim i, contor As Integer
 
-        ' If the first pivot is not positive, execution goes straight to Singular with i still 0.
+        ' If the first pivot is not positive, execution goes straight to Singular with i = 1.
         If diag(1) <= 0 Then
+            i = 1
         Else
             diag(1) = Math.Sqrt(diag(1))
             If cnudo = 1 Then Exit Sub
@@ -2079,6 +2080,7 @@ Singular:
                     If ee(idiag + 1) = 1 Then
                         valorpreajuste = ee(idiag + 6)
                     Else
+                        valorpreajuste = 0
                         delh = h1(I) - zn(I)
                         If delh > 0 Then
                             auxil = Math.Sqrt(delh)
@@ -2124,7 +2126,7 @@ Singular:
             itera = 0
 
             For I2 = 1 To cnudo
-                itera = AsignarGasto(I2, FlujoNeto, ListoNumAsig, ListoTramAsig)
+                itera = itera Or AsignarGasto(I2, FlujoNeto, ListoNumAsig, ListoTramAsig)
             Next I2
 
             ' No node could be resolved in this pass, so some loop remains open. One link is fixed
@@ -2457,6 +2459,7 @@ AsignaCaudal:
 
             Else
                 ' tramo con caudal distribuido
+                If formula = "H" Then p = 1.852 Else p = 2
                 ra = 1 / (longi(j) * k(j) ^ p)
                 qini = (Math.Abs(dq) / (ra * longi(j))) ^ (1 / p)
                 ' Same fixed-point iteration as in ahps, but it exits silently after 100 steps.

@@ -96,7 +96,7 @@ Module Module1
     ''' Same flat row-order copy as in RedimPreserve2Dnudos, here with rows of 11 values (columns 0
     ''' to 10). The column count must stay the same for rows to line up.
     ''' </summary>
-    Public Sub RedimPreserveZa(ByVal NuevaD As Integer, ByVal a(,) As Single)
+    Public Sub RedimPreserveZa(ByVal NuevaD As Integer, ByRef a(,) As Single)
         ' Copiar matriz existente en una matriz temporal
         Dim VieAnd(,) As Single
         Dim VieA As Integer
@@ -123,7 +123,7 @@ Module Module1
     ''' growing, rows Dviejo + 1 to Dnuevo start at 0. Dviejo must not exceed the current upper
     ''' bound of a.
     ''' </summary>
-    Public Sub REDIMENza(ByVal Dviejo As Integer, ByVal Dnuevo As Integer, ByVal a(,) As Single)
+    Public Sub REDIMENza(ByVal Dviejo As Integer, ByVal Dnuevo As Integer, ByRef a(,) As Single)
         Dim i As Integer
         Dim j As Integer
         Dim aux(Dnuevo, 10) As Single
@@ -501,6 +501,7 @@ Module Module1
                             If resp2 = DialogResult.No Then
                                 GoTo Salir
                             End If
+                            Exit Select
                         Else
                             ' DIA, DIAMETRO.
                             If cc(jo) <= 0 Then
@@ -652,7 +653,6 @@ Salir:
             k2 = k1 + 1
             If k2 > 7 Then k2 = 5
             If ee(jo + k1) = ee(jo + k2) Then
-                errores = errores + 1
                 p9 = 1
             End If
         Next k1

@@ -16,6 +16,20 @@ Public Class GarleNoTests
         Return Responder(Sub() Call New GarleNo.Form8().Show())
     End Function
 
+    ' The first solve alone, as Form8_Load runs it (ahcp, then ahai): h1 gets the starting heads
+    ' (m), qo the flows that ahai derives from them (l/s) and k the section coefficients (SI).
+    Private Sub Arrancar()
+        Dim f8 As New GarleNo.Form8
+        Dim invp(cnudo + 1), perm(cnudo), xenv(cnudo + 1) As Integer
+        ReDim k(ctramo), h1(cnudo)
+        iflag = 0
+        cu()
+        f8.ahcp(cnudo, ctramo, envsze, nudos, indice, cc, dia, TTRAMO, longi, tnudo, ee, ijoe, k, invp, perm, xenv, formula)
+        f8.ahai(cnudo, ctramo, envsze, iflag, nudos, TTRAMO, indice, dia, longi, qdistr, k, zn, tnudo, ee, ijoe, invp, perm, xenv, h1, ket7)
+        rcu()
+        f8.Dispose()
+    End Sub
+
     ' Value of a "Резултат"/"Стойност" row of Form13, without its unit.
     Private Function Valor(ByVal f As GarleNo.Form13, ByVal nombre As String) As Single
         For Each r As DataGridViewRow In f.DataGridView2.Rows
@@ -57,6 +71,119 @@ Public Class GarleNoTests
         Assert.Equal(1, textos.Count)
         Assert.Contains("НЕ Е ВЪЗМОЖНО ДА СЕ НАМЕРИ РЕШЕНИЕ", textos(0))
         Assert.Equal(0, Application.OpenForms.OfType(Of GarleNo.Form8)().First().DataGridView1.RowCount)
+    End Sub
+
+    ' A plain node whose only section is of type 3 (no coefficient) is the solver's first row:
+    ' its zero pivot is reported like any other, and ahps does not run.
+    <Fact>
+    Public Sub Form8PrimerPivoteNuloSeReporta()
+        GarleNoEjemplo.Ejemplo.Llenar()
+        tnudo(1) = 0
+        TTRAMO(5) = 3
+        Dim textos As List(Of String) = Responder(Sub() Call New GarleNo.Form8().Show())
+        Assert.Equal(1, textos.Count)
+        Assert.Contains("НЕ Е ВЪЗМОЖНО ДА СЕ НАМЕРИ РЕШЕНИЕ", textos(0))
+        Assert.Contains("Резерв.", textos(0))
+        Assert.Equal(0, Application.OpenForms.OfType(Of GarleNo.Form8)().First().DataGridView1.RowCount)
+    End Sub
+
+    ' Section 5 as a check valve (type 2) towards the reservoir: the reservoir's head is higher, so
+    ' the valve closes, and the pump alone feeds the 60 l/s.
+    <Fact>
+    Public Sub Form8ValvulaDeRetencionCerradaNoDaNaN()
+        GarleNoEjemplo.Ejemplo.Llenar()
+        TTRAMO(5) = 2
+        Dim textos As List(Of String) = Responder(Sub() Call New GarleNo.Form8().Show())
+        Assert.Contains("НОРМАЛНО ПОСТИГНАТО РЕШЕНИЕ", textos.Last())
+        Assert.Equal(0, qo(5))
+        Assert.Equal(60, qo(1), 1)
+        Assert.InRange(h1(4), 60, 130)
+    End Sub
+
+    ' A pressure-reducing valve (type 4) enters the first solve as a fixed flow only, so the
+    ' starting heads do not depend on its place in the section list.
+    <Fact>
+    Public Sub Form8ValvulaReductoraSinCoeficienteDeOtroTramo()
+        GarleNoEjemplo.Ejemplo.Llenar()
+        TTRAMO(1) = 4
+        Arrancar()
+        Dim primero() As Double = h1.Clone()
+        GarleNoEjemplo.Ejemplo.Llenar()
+        nudos(1, 1) = 4 : nudos(1, 2) = 1 : nudos(5, 1) = 2 : nudos(5, 2) = 3
+        longi(1) = 1000 : longi(5) = 800
+        TTRAMO(5) = 4
+        Arrancar()
+        For i As Integer = 3 To 5
+            Assert.InRange(h1(i) - primero(i), -0.01, 0.01)
+        Next
+    End Sub
+
+    ' A distributed off-take q (m³/s per m) on section 1 puts half of q·L on each end node in the
+    ' first solve, and that section's flow Q at its start meets Manning's loss with off-take,
+    ' dh = (Q³ − (Q − q·L)³) / (3·q·L·k²).
+    <Fact>
+    Public Sub Form8ArranqueConGastoDistribuido()
+        GarleNoEjemplo.Ejemplo.Llenar()
+        ee(ijoe(3) + 1) = 25
+        Arrancar()
+        Dim mitad() As Double = h1.Clone()
+        GarleNoEjemplo.Ejemplo.Llenar()
+        qdistr(1) = 0.01 / 800
+        Arrancar()
+        For i As Integer = 3 To 5
+            Assert.InRange(h1(i) - mitad(i), -0.01, 0.01)
+        Next
+        Dim q As Double = qo(1) / 1000
+        Dim dh As Double = (q ^ 3 - Math.Abs(q - 0.01) ^ 3) / (3 * 0.01 * k(1) ^ 2)
+        Assert.InRange(dh - (h1(2) - h1(3)), -0.01, 0.01)
+    End Sub
+
+    ' AjustarGastos: a type 35 node in its normal state whose head is below its level gives no
+    ' flow, also after one that does.
+    <Fact>
+    Public Sub AjustarGastosTipo35BajoSuNivelNoDaCaudal()
+        cnudo = 3 : ctramo = 2
+        tnudo = {0, 35, 35, 7}
+        ijoe = {0, 0, 11, 22, 23}
+        ReDim ee(23), qo(2), TTRAMO(2), nudos(2, 2)
+        ee(11) = 0.002 : ee(22) = 0.002
+        zn = {0, 10, 50, 0}
+        h1 = {0, 30, 40, 30}
+        nudos(1, 1) = 1 : nudos(1, 2) = 3 : nudos(2, 1) = 2 : nudos(2, 2) = 3
+        Dim f8 As New GarleNo.Form8
+        f8.AjustarGastos(ijoe, ee, tnudo, nudos, qo, h1, zn, cnudo, ctramo)
+        Assert.Equal(-0.002 * Math.Sqrt(20), qo(1), 5)
+        Assert.Equal(0, qo(2))
+    End Sub
+
+    ' errores counts each error once: a pipe with no diameter number, and a pump curve with two
+    ' equal flows.
+    <Fact>
+    Public Sub ErroresCuentaCadaErrorUnaVez()
+        GarleNoEjemplo.Ejemplo.Llenar()
+        indice(2) = 0
+        Dim textos As List(Of String) = Responder(Sub() errores())
+        Assert.Equal(2, textos.Count)
+        Assert.Contains("№ на диаметър = 0", textos(0))
+        Assert.Contains("Брой грешки в данните = 1", textos(1))
+        GarleNoEjemplo.Ejemplo.Llenar()
+        ee(ijoe(2) + 6) = 0
+        textos = Responder(Sub() errores())
+        Assert.Contains("Еднакви дебити", textos(0))
+        Assert.Contains("Брой грешки в данните = 1", textos.Last())
+    End Sub
+
+    ' Module1's resizing routines resize the caller's array and keep its values.
+    <Fact>
+    Public Sub RedimDeZaCambiaElArregloDelLlamador()
+        Dim a(2, 10) As Single
+        a(2, 10) = 7
+        RedimPreserveZa(4, a)
+        Assert.Equal(4, UBound(a, 1))
+        Assert.Equal(7, a(2, 10))
+        REDIMENza(4, 6, a)
+        Assert.Equal(6, UBound(a, 1))
+        Assert.Equal(7, a(2, 10))
     End Sub
 
     <Fact>
