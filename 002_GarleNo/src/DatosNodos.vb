@@ -189,7 +189,7 @@ Public Class DatosNodos
                 CInt(DataGridView1.Rows(iprevio - 1).Cells(2).Value()) >= 36 AndAlso CInt(DataGridView1.Rows(iprevio - 1).Cells(2).Value()) <= 47 OrElse
                 CInt(DataGridView1.Rows(iprevio - 1).Cells(2).Value()) > 48 Then
             Else
-                csource = tnudo(iprevio)
+                csource = DataGridView1.Rows(iprevio - 1).Cells(2).Value()
                 ctarget = tnudoprevio
             End If
 
@@ -198,7 +198,7 @@ Public Class DatosNodos
                 ' new description is written and is then restored, so the user still cannot type
                 ' there.
                 DataGridView1.Rows(iprevio - 1).Cells("Описание").ReadOnly = False
-                DataGridView1.Rows(iprevio - 1).Cells("Описание").Value = descn(tnudo(iprevio))
+                DataGridView1.Rows(iprevio - 1).Cells("Описание").Value = descn(csource)
                 DataGridView1.Rows(iprevio - 1).Cells("Описание").ReadOnly = True
                 HuboCambios = True
                 SimulacionYa = False
@@ -494,6 +494,6 @@ Public Class DatosNodos
 
     Private Sub DataGridView3_RowLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView3.RowLeave
         ' RowCount includes the new-row placeholder while adding is allowed.
-        If DataGridView3.RowCount > 11 Then DataGridView3.AllowUserToAddRows = False
+        If DataGridView3.RowCount > 10 Then DataGridView3.AllowUserToAddRows = False
     End Sub
 End Class

@@ -242,15 +242,16 @@ Public Class Form11
                     End If
                 Next
                 ' When no name matches, the For ends with xx = cnudo + 1, which is how the miss is
-                ' detected. The message is shown and the loop goes on with the next section.
-                If (xx = cnudo + 1) Then ShowMsg("В списъка на възли няма възел " & usau & " (вж. участък " & tramo(x) & ")", "", ShowMsgImage.Critical, "Грешка")
+                ' detected. The message is shown and OK stops there: the form stays open and no
+                ' change is recorded, as when the diameter table fails below.
+                If (xx = cnudo + 1) Then ShowMsg("В списъка на възли няма възел " & usau & " (вж. участък " & tramo(x) & ")", "", ShowMsgImage.Critical, "Грешка") : Exit Sub
                 For xx = 1 To cnudo
                     If Trim(sdos) = Trim(nudo(xx)) Then
                         nudos(x, 2) = xx
                         Exit For
                     End If
                 Next
-                If (xx = cnudo + 1) Then ShowMsg("В списъка на възли няма възел " & sdos & " (вж. участък " & tramo(x) & ")", "", ShowMsgImage.Critical, "Грешка")
+                If (xx = cnudo + 1) Then ShowMsg("В списъка на възли няма възел " & sdos & " (вж. участък " & tramo(x) & ")", "", ShowMsgImage.Critical, "Грешка") : Exit Sub
                 TTRAMO(x) = myDataTable.Rows(x - 1).Item("Тип")
                 longi(x) = Convert.ToDecimal(myDataTable.Rows(x - 1).Item("Дължина (м)"))
                 indice(x) = Convert.ToInt32(myDataTable.Rows(x - 1).Item("№ диаметър"))

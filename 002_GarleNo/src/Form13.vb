@@ -22,8 +22,8 @@ Public Class Form13
             End Select
 
         Next
-        ' With no special nodes the list is empty and setting index 0 throws.
-        ListBox1.SelectedIndex = 0
+        ' With no special nodes the list stays empty and nothing is selected.
+        If ListBox1.Items.Count > 0 Then ListBox1.SelectedIndex = 0
         DataGridView2.ColumnCount = 2
 
         DataGridView2.Columns(0).Name = "Резултат"

@@ -184,47 +184,48 @@ Public Class Form4
         ' This must equal the DataTable name, or the grid ignores the style.
         findxA.MappingName = "TablaTramos"
 
+        Dim g As Graphics = Me.CreateGraphics()
         Dim Col0 As New DataGridTextBoxColumn
         Col0.MappingName = "№"
         Col0.HeaderText = "№"
         ' Widths come from measuring sample text in the form's font. The underscores pad each side
         ' of the header, and "123456" leaves room for six digits.
-        Col0.Width = Me.CreateGraphics().MeasureString("123456", Me.Font).Width
+        Col0.Width = g.MeasureString("123456", Me.Font).Width
         Col0.Alignment = HorizontalAlignment.Center
         findxA.GridColumnStyles.Add(Col0)
 
         Dim Col1 As New DataGridTextBoxColumn
         Col1.MappingName = "Участък"
         Col1.HeaderText = "Участък"
-        Col1.Width = Me.CreateGraphics().MeasureString("_Участък_", Me.Font).Width
+        Col1.Width = g.MeasureString("_Участък_", Me.Font).Width
         Col1.Alignment = HorizontalAlignment.Center
         findxA.GridColumnStyles.Add(Col1)
 
         Dim Col2 As New DataGridTextBoxColumn
         Col2.MappingName = "Тип"
         Col2.HeaderText = "Тип"
-        Col2.Width = Me.CreateGraphics().MeasureString("_Тип_", Me.Font).Width
+        Col2.Width = g.MeasureString("_Тип_", Me.Font).Width
         Col2.Alignment = HorizontalAlignment.Center
         findxA.GridColumnStyles.Add(Col2)
 
         Dim Col3 As New DataGridTextBoxColumn
         Col3.MappingName = "От възел"
         Col3.HeaderText = "От възел"
-        Col3.Width = Me.CreateGraphics().MeasureString("_От възел_", Me.Font).Width
+        Col3.Width = g.MeasureString("_От възел_", Me.Font).Width
         Col3.Alignment = HorizontalAlignment.Center
         findxA.GridColumnStyles.Add(Col3)
 
         Dim Col4 As New DataGridTextBoxColumn
         Col4.MappingName = "До възел"
         Col4.HeaderText = "До възел"
-        Col4.Width = Me.CreateGraphics().MeasureString("_Do възел_", Me.Font).Width
+        Col4.Width = g.MeasureString("_Do възел_", Me.Font).Width
         Col4.Alignment = HorizontalAlignment.Center
         findxA.GridColumnStyles.Add(Col4)
 
         Dim Col5 As New DataGridTextBoxColumn
         Col5.MappingName = "Дължина (м)"
         Col5.HeaderText = "Дължина (м)"
-        Col5.Width = Me.CreateGraphics().MeasureString("_Дължина (м)_", Me.Font).Width
+        Col5.Width = g.MeasureString("_Дължина (м)_", Me.Font).Width
         Col5.Alignment = HorizontalAlignment.Center
         findxA.GridColumnStyles.Add(Col5)
 
@@ -242,30 +243,31 @@ Public Class Form4
                 Col6.HeaderText = "Грапавина (мм)"
         End Select
         ' This column is sized from the roughness label whichever formula supplies the header.
-        Col6.Width = Me.CreateGraphics().MeasureString("_Грапавина (мм)_", Me.Font).Width
+        Col6.Width = g.MeasureString("_Грапавина (мм)_", Me.Font).Width
         Col6.Alignment = HorizontalAlignment.Center
         findxA.GridColumnStyles.Add(Col6)
 
         Dim Col7 As New DataGridTextBoxColumn
         Col7.MappingName = "Дебит (л/с)"
         Col7.HeaderText = "Дебит (л/с)"
-        Col7.Width = Me.CreateGraphics().MeasureString("_Дебит (л/с)_", Me.Font).Width
+        Col7.Width = g.MeasureString("_Дебит (л/с)_", Me.Font).Width
         Col7.Alignment = HorizontalAlignment.Center
         findxA.GridColumnStyles.Add(Col7)
 
         Dim Col8 As New DataGridTextBoxColumn
         Col8.MappingName = "Скорост (м/с)"
         Col8.HeaderText = "Скорост (м/с)"
-        Col8.Width = Me.CreateGraphics().MeasureString("_Скорост (м/с)_", Me.Font).Width
+        Col8.Width = g.MeasureString("_Скорост (м/с)_", Me.Font).Width
         Col8.Alignment = HorizontalAlignment.Center
         findxA.GridColumnStyles.Add(Col8)
 
         Dim Col9 As New DataGridTextBoxColumn
         Col9.MappingName = "Загуба на напор (м)"
         Col9.HeaderText = "Загуба на напор (м)"
-        Col9.Width = Me.CreateGraphics().MeasureString("_Загуба на напор (м)_", Me.Font).Width
+        Col9.Width = g.MeasureString("_Загуба на напор (м)_", Me.Font).Width
         Col9.Alignment = HorizontalAlignment.Center
         findxA.GridColumnStyles.Add(Col9)
+        g.Dispose()
         DataGridView1.TableStyles.Add(findxA)
 
         ' Bind the DataGrid to the DataTable.

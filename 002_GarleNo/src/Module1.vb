@@ -82,10 +82,10 @@ Partial Module Module1
 
         f.Text = Title
         f.TextLabel.Text = Text
-        f.Sound = System.Media.SystemSounds.Question
         f.SizeForm()
         f.StartPosition = FormStartPosition.CenterScreen
-        Return f.ShowDialog()
+        ShowMsg = f.ShowDialog()
+        f.Dispose()
 
     End Function
 

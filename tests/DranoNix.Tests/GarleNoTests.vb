@@ -216,6 +216,55 @@ Public Class GarleNoTests
         Assert.Equal(q * hb / (1.02 * ef), Valor(f13, "Мощност помпа"), 0)
     End Sub
 
+    ' Form13 on a network without special nodes opens with an empty list.
+    <Fact>
+    Public Sub Form13SinNodosEspecialesSeAbre()
+        GarleNoEjemplo.Ejemplo.Llenar()
+        tnudo(2) = 0
+        Dim f13 As New GarleNo.Form13
+        f13.Show()
+        Assert.True(f13.Visible)
+        Assert.Equal(0, f13.ListBox1.Items.Count)
+    End Sub
+
+    ' OK with a node name that is not in the node list names it and stays open, with no change
+    ' recorded.
+    <Fact>
+    Public Sub Form11NodoQueNoExisteNoSeAcepta()
+        GarleNoEjemplo.Ejemplo.Llenar()
+        Dim f11 As New GarleNo.Form11
+        f11.Show()
+        HuboCambios = False
+        CType(f11.DataGridView1.DataSource, DataTable).Rows(4)("До възел") = "Резерв"
+        Dim textos As List(Of String) = Responder(Sub() f11.Button1.PerformClick())
+        Assert.Equal(1, textos.Count)
+        Assert.Contains("няма възел Резерв ", textos(0))
+        Assert.True(f11.Visible)
+        Assert.False(HuboCambios)
+    End Sub
+
+    ' DatosNodos: a type typed in the Тип column shows that type's description once the cell is
+    ' left; once the curve holds ten points, leaving a row ends the adding of points.
+    <Fact>
+    Public Sub DatosNodosTipoEscritoYDecimoPunto()
+        GarleNoEjemplo.Ejemplo.Llenar()
+        ee(ijoe(2) + 4) = 9
+        Dim dn As New GarleNo.DatosNodos
+        dn.Show()
+        Dim g As DataGridView = dn.DataGridView1
+        g.CurrentCell = g(2, 2)
+        g.BeginEdit(True)
+        g.EditingControl.Text = "7"
+        g.CurrentCell = g(1, 2)
+        Assert.Equal(descn(7), g.Rows(2).Cells("Описание").Value)
+        g.CurrentCell = g(1, 1)
+        Dim c As DataGridView = dn.DataGridView3
+        Assert.Equal(10, c.RowCount)
+        CType(c.DataSource, DataTable).Rows.Add(90, 60, 60)
+        c.CurrentCell = c(0, 9)
+        Assert.False(c.AllowUserToAddRows)
+    End Sub
+
     <Fact>
     Public Sub Form11YDatosNodosMuestranLosDatos()
         GarleNoEjemplo.Ejemplo.Llenar()
