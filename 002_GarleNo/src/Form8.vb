@@ -199,6 +199,7 @@ Public Class Form8
         Dim roc, wtsum, ra As Single
         Dim sdiag(cnudo) As Single
         ReDim rhs(cnudo)
+        ReDim Preserve QDISTR(ctramo)
         Dim senv(envsze + 1) As Single
         Dim vol, AporteAlturas As Single
         Dim iend, lookc, lookr, row, posit As Integer

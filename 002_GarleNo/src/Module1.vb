@@ -43,6 +43,7 @@ Partial Module Module1
         f.Button1.DialogResult = DialogResult.OK
         f.Button2.Visible = False
         f.Button3.Visible = False
+        f.Sound = System.Media.SystemSounds.Question
 
         Select Case Icon
             Case ShowMsgImage.Alert
