@@ -231,7 +231,7 @@ Partial Public Class Form6
             Case 16, 48
                 ' What the valve (type ee(j + 39), 1 for the first of tvalvula) loses beyond its loss
                 ' when fully open, which the local losses hold: Valvula with no orifice after it.
-                perdida = perdida + Q * Math.Abs(Q) / Valvula(Math.Max(0, ee(j + 39) - 1), 1000 * ee(j + 38), Apertura(j + 40, j + 56), Single.PositiveInfinity) ^ 2
+                perdida = perdida + Q * Math.Abs(Q) / Valvula(ee(j + 39), 1000 * ee(j + 38), Apertura(j + 40, j + 56), Single.PositiveInfinity) ^ 2
         End Select
         Return cs - bs * Q + Bomba(i, Q) - perdida - cd - bd * Q
     End Function

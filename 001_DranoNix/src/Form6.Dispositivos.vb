@@ -320,7 +320,7 @@ Partial Class Form6
         If tnudo(i) = 10 Or hp <= zn(i) Then Return 0
         cd = ee(j + 6) / Math.Sqrt(ee(j + 5))
         If tnudo(i) = 12 And ee(j + 9) >= 1 Then
-            cd = Valvula(Math.Max(0, ee(j + 7) - 1), ee(j + 8), Apertura(j + 9, j + 12), cd)
+            cd = Valvula(ee(j + 7), ee(j + 8), Apertura(j + 9, j + 12), cd)
         End If
         Return cd * Math.Sqrt(hp - zn(i))
     End Function

@@ -480,14 +480,14 @@ Public Class Form6
 
         Select Case tnudo(i)
             Case 9
-                cd = Valvula(Math.Max(0, ee(j + 1) - 1), ee(j + 2), Apertura(j + 3, j + 8), ee(j + 6) / Math.Sqrt(ee(j + 5)))
+                cd = Valvula(ee(j + 1), ee(j + 2), Apertura(j + 3, j + 8), ee(j + 6) / Math.Sqrt(ee(j + 5)))
             Case 40
                 If t >= ee(j + 4) Then
                     x = 1
                 ElseIf t > ee(j + 3) Then
                     x = (t - ee(j + 3)) / (ee(j + 4) - ee(j + 3))
                 End If
-                cd = Valvula(Math.Max(0, ee(j + 1) - 1), ee(j + 2), x, ee(j + 7) / 1000 / Math.Sqrt(ee(j + 8)))
+                cd = Valvula(ee(j + 1), ee(j + 2), x, ee(j + 7) / 1000 / Math.Sqrt(ee(j + 8)))
             Case Else
                 cd = ee(j + 6) / Math.Sqrt(ee(j + 5))
         End Select
@@ -527,14 +527,15 @@ Public Class Form6
     End Function
 
     ''' <summary>
-    ''' Discharge coefficient of an orifice cd behind a valve of type tipo (the tvalvula index, one
-    ''' less than the position Form9 stores) and diameter dmm (mm) at
+    ''' Discharge coefficient of an orifice cd behind a valve of type tipo (the position Form9
+    ''' stores, 1 for the first of tvalvula; 0 counts as the first) and diameter dmm (mm) at
     ''' opening tau: the valve adds its loss above the open state, K(tau) - K(1), by kvalv with the
     ''' conductance 1/√K straight between the 10 % rows (0 when closed).
     ''' </summary>
     Private Function Valvula(ByVal tipo As Integer, ByVal dmm As Single, ByVal tau As Single, ByVal cd As Single) As Single
         Dim m As Integer
         Dim c0, kv, av As Single
+        tipo = Math.Max(0, tipo - 1)
         If tau <= 0 Then Return 0
         If tau >= 1 Then Return cd
         m = Int(tau * 10)
