@@ -22,6 +22,13 @@ Public Class DatosNodosTests
         Next
     End Sub
 
+    ' Form9 filled through Llenar with the types t, and OK pressed.
+    Private Sub Guardar(ByVal p As Form1, ByVal ParamArray t() As Integer)
+        Dim f As Form9 = Abrir(p)
+        Llenar(f, t)
+        Responder(Sub() f.Button2.PerformClick())
+    End Sub
+
     Private Sub Ir(ByVal f As Form9, ByVal i As Integer)
         f.DataGridView1.CurrentCell = f.DataGridView1.Rows(i - 1).Cells(1)
         Application.DoEvents()
@@ -70,9 +77,8 @@ Public Class DatosNodosTests
     <Fact>
     Public Sub ПразнаКлеткаСеОтказваБезЗагубаНаДанни()
         Dim p As Form1 = Principal()
-        Dim f As Form9 = Abrir(p)
-        Llenar(f)
-        Responder(Sub() f.Button2.PerformClick())
+        Guardar(p)
+        Dim f As Form9
 
         f = Abrir(p)
         f.DataGridView1.Rows(6).Cells(1).Value = DBNull.Value
@@ -108,9 +114,8 @@ Public Class DatosNodosTests
     <Fact>
     Public Sub ЗаконЗаЗатварянеОставаПриСмянаНаТипа()
         Dim p As Form1 = Principal()
-        Dim f As Form9 = Abrir(p)
-        Llenar(f, 0, 0, 0, 9, 9)
-        Responder(Sub() f.Button2.PerformClick())
+        Guardar(p, 0, 0, 0, 9, 9)
+        Dim f As Form9
 
         For Each nd As Integer In {4, 5}
             f = Abrir(p)
@@ -147,9 +152,8 @@ Public Class DatosNodosTests
     <Fact>
     Public Sub ValoresConPuntoSeLeenEnCualquierCultura()
         Dim p As Form1 = Principal()
-        Dim f As Form9 = Abrir(p)
-        Llenar(f, 0, 0, 0, 9)
-        Responder(Sub() f.Button2.PerformClick())
+        Guardar(p, 0, 0, 0, 9)
+        Dim f As Form9
         Dim j As Integer = ijoe(4)
         ee(j + 2) = 532.6
         ee(j + 3) = 1
@@ -175,9 +179,8 @@ Public Class DatosNodosTests
     <Fact>
     Public Sub РастящБлокНеКопираЧуждиПолета()
         Dim p As Form1 = Principal()
-        Dim f As Form9 = Abrir(p)
-        Llenar(f, 0, 4)
-        Responder(Sub() f.Button2.PerformClick())
+        Guardar(p, 0, 4)
+        Dim f As Form9
         For k As Integer = 1 To 13
             ee(ijoe(2) + k) = k
         Next
@@ -196,10 +199,8 @@ Public Class DatosNodosTests
     <Fact>
     Public Sub ИнформеНомбраЕлТипоДеВалвулаЕлегидо()
         Dim p As Form1 = Principal()
+        Guardar(p, 0, 0, 9)
         Dim f As Form9 = Abrir(p)
-        Llenar(f, 0, 0, 9)
-        Responder(Sub() f.Button2.PerformClick())
-        f = Abrir(p)
         Ir(f, 3)
         f.DataGridView2.Rows(0).Cells(1).Value = tvalvula(6)
         f.DataGridView2.Rows(1).Cells(1).Value = "300"
@@ -213,10 +214,8 @@ Public Class DatosNodosTests
     <Fact>
     Public Sub Tipo16MuestraElSeptimoTipoDeValvula()
         Dim p As Form1 = Principal()
+        Guardar(p, 16)
         Dim f As Form9 = Abrir(p)
-        Llenar(f, 16)
-        Responder(Sub() f.Button2.PerformClick())
-        f = Abrir(p)
         Ir(f, 1)
         f.DataGridView2.Rows(7).Cells(1).Value = tvalvula(6)
         DejarDetalles(f)
@@ -234,10 +233,8 @@ Public Class DatosNodosTests
     <Fact>
     Public Sub CurvaEscritaEnLaRejillaGuardaTodosLosPuntos()
         Dim p As Form1 = Principal()
+        Guardar(p, 14)
         Dim f As Form9 = Abrir(p)
-        Llenar(f, 14)
-        Responder(Sub() f.Button2.PerformClick())
-        f = Abrir(p)
         Ir(f, 1)
         Dim g As DataGridView = f.DataGridView3
         Assert.Equal(3, g.RowCount - 1)
@@ -270,9 +267,8 @@ Public Class DatosNodosTests
     <Fact>
     Public Sub CurvasDeCuatroCuadrantesSeAbrenDesdeElTipo16()
         Dim p As Form1 = Principal()
-        Dim f As Form9 = Abrir(p)
-        Llenar(f, 16)
-        Responder(Sub() f.Button2.PerformClick())
+        Guardar(p, 16)
+        Dim f As Form9
         CurvasWHT.Clear()
         f = Abrir(p)
         Ir(f, 1)
@@ -294,10 +290,8 @@ Public Class DatosNodosTests
     <Fact>
     Public Sub InformeLeeLosCamposDeLosDispositivosDeBomba()
         Dim p As Form1 = Principal()
+        Guardar(p, 20, 21, 23, 3)
         Dim f As Form9 = Abrir(p)
-        Llenar(f, 20, 21, 23, 3)
-        Responder(Sub() f.Button2.PerformClick())
-        f = Abrir(p)
         For Each c As Integer() In {New Integer() {1, 9}, New Integer() {2, 9}, New Integer() {3, 6}, New Integer() {4, 3}}
             Ir(f, c(0))
             f.DataGridView2.Rows(c(1)).Cells(1).Value = CStr(10 + c(0))
