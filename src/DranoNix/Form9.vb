@@ -309,7 +309,7 @@ Public Class Form9
         Dim dtt As Integer
         Dim j As Integer
         Dim neema() As Single
-        Dim k, l, m As Integer
+        Dim k, m As Integer
 
         ' Node i's fields sit in ee(ijoe(i) + 1) through ee(ijoe(i + 1)), and cdn gives the block
         ' size for each type. dtt is the change in size: positive when the new type needs fewer
@@ -1284,7 +1284,7 @@ Public Class Form9
 
         Dim rowA As DataRow
         Dim comboCBMetodo As DataGridViewComboBoxCell
-        Dim i, k, l, m, j, v As Integer
+        Dim i, j As Integer
         Dim rows1() As DataRow
         Dim m1 As Single
         Dim rows2() As DataRow
@@ -1294,7 +1294,6 @@ Public Class Form9
         Dim rows4() As DataRow
         Dim m4 As Single
         Dim ki As Integer
-        Dim p As Integer
 
         Select Case tnudo(nodo)
 
