@@ -261,7 +261,6 @@ Public Class Form11
         ' Grid rows are 0-based and the arrays 1-based, so grid row 0 is section 1.
         Dim iactua As Short = DataGridView1.CurrentCellAddress.Y + 1
         If iactua <= 0 Then Exit Sub
-        Dim jactua As Short = DataGridView1.CurrentCellAddress.X
         ' Reads the type in the "Тип" cell of the newly current row only to show its description:
         ' TTRAMO is not written, as OK takes no pipe change. An empty cell counts as no type.
         Dim ttipo As Integer = If(IsDBNull(DataGridView1.Rows(iactua - 1).Cells(4).Value), -1, DataGridView1.Rows(iactua - 1).Cells(4).Value)
