@@ -115,7 +115,7 @@ Partial Class Form6
         k = dkent(i)
         If q < 0 Then k = dksal(i)
         hw = hw + k * q * Math.Abs(q)
-        If dlcon(i) > 0 And dacon(i) > 0 Then hw = hw + dlcon(i) / (9.81 * dacon(i)) * (q - dqdis(i)) / dt
+        If dlcon(i) > 0 And dacon(i) > 0 Then hw = hw + dlcon(i) / (g * dacon(i)) * (q - dqdis(i)) / dt
         Return hw
     End Function
 
@@ -171,9 +171,9 @@ Partial Class Form6
         dlar(i) = lar
         darea(i) = Math.PI * dtq ^ 2 / 4
         ' Velocity head lost in the connection; air valves add the air's orifice head, in water.
-        dka(i) = 1 / (2 * 9.81 * (Math.PI * dc ^ 2 / 4) ^ 2)
+        dka(i) = 1 / (2 * g * (Math.PI * dc ^ 2 / 4) ^ 2)
         If lar > 0 Then
-            dka(i) = dka(i) + raire / (2 * 9.81 * (nv * Math.PI * dor ^ 2 / 4) ^ 2)
+            dka(i) = dka(i) + raire / (2 * g * (nv * Math.PI * dor ^ 2 / 4) ^ 2)
             dtecho(i) = fondo + dtq
             dvol(i) = darea(i) * lar
         Else
@@ -217,7 +217,7 @@ Partial Class Form6
     ''' </summary>
     Sub IniciarVentosa(ByVal i As Integer, ByVal n As Single, ByVal dor As Single, ByVal retiene As Boolean)
         dka(i) = 0
-        If n * dor > 0 Then dka(i) = raire / (2 * 9.81 * (n * Math.PI * dor ^ 2 / 4) ^ 2)
+        If n * dor > 0 Then dka(i) = raire / (2 * g * (n * Math.PI * dor ^ 2 / 4) ^ 2)
         dretiene(i) = retiene
         daire(i) = 0
         dvol(i) = 0
