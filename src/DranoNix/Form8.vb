@@ -32,7 +32,7 @@ Public Class Form8
         If Module1.errores > 0 Then Exit Sub
         ' One Graphics measures every column header below and is released at the end.
         Dim gr As Graphics = CreateGraphics()
-        Dim c1, c2, cot1, cot2, tota As Single
+        Dim c1, c2, tota As Single
         Dim i, isgodn, kk As Short
         Dim ii, sgodn, j, ied As Integer
         Dim aC_ID As New DataColumn
@@ -130,8 +130,8 @@ Public Class Form8
                 ' A table style applies only when its MappingName matches the DataTable name given
                 ' at construction, "TablaValores". Each column style's MappingName must likewise
                 ' equal its ColumnName.
-                Dim myTableStylee As New DataGridTableStyle
-                With myTableStylee
+                Dim myTableStyle As New DataGridTableStyle
+                With myTableStyle
                     .MappingName = "TablaValores"
                     ' mystylenumero is created once and reused by whichever case runs. Only one
                     ' table style is ever added per call.
@@ -147,7 +147,7 @@ Public Class Form8
                     .Width = gr.MeasureString("_Време (с)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
-                myTableStylee.GridColumnStyles.Add(mystyletiempo)
+                myTableStyle.GridColumnStyles.Add(mystyletiempo)
                 Dim mystylehead As New DataGridTextBoxColumn
                 With mystylehead
                     .MappingName = "Напор (м)"
@@ -155,7 +155,7 @@ Public Class Form8
                     .Width = gr.MeasureString("_Напор (м)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
-                myTableStylee.GridColumnStyles.Add(mystylehead)
+                myTableStyle.GridColumnStyles.Add(mystylehead)
                 Dim mystyleq As New DataGridTextBoxColumn
                 With mystyleq
                     .MappingName = "Дебит във възела (л/с)"
@@ -163,7 +163,7 @@ Public Class Form8
                     .Width = gr.MeasureString("_Дебит във възела (л/с)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
-                myTableStylee.GridColumnStyles.Add(mystyleq)
+                myTableStyle.GridColumnStyles.Add(mystyleq)
                 Select Case Module1.tnudo(Module1.nimpi(n))
                     Case 14, 15, 16, 18, 20, 21, 22, 24, 26, 27, 32, 48
                         Dim mystylevelocity As New DataGridTextBoxColumn
@@ -173,9 +173,9 @@ Public Class Form8
                             .Width = gr.MeasureString("_Обороти/мин_", Font).Width
                             .Alignment = HorizontalAlignment.Center
                         End With
-                        myTableStylee.GridColumnStyles.Add(mystylevelocity)
+                        myTableStyle.GridColumnStyles.Add(mystylevelocity)
                 End Select
-                DataGrid1.TableStyles.Add(myTableStylee)
+                DataGrid1.TableStyles.Add(myTableStyle)
                 DataGrid1.DataSource = myDataTable
             Case 2
                 aC_ID = New DataColumn
@@ -353,8 +353,8 @@ Public Class Form8
                         myDataTable.Rows.Add(aRow)
                     Next
                 End If
-                Dim myTableStylese As New DataGridTableStyle
-                With myTableStylese
+                Dim myTableStyle As New DataGridTableStyle
+                With myTableStyle
                     .MappingName = "TablaValores"
                     .GridColumnStyles.Add(mystylenumero)
                 End With
@@ -365,7 +365,7 @@ Public Class Form8
                     .Width = gr.MeasureString("_Метраж_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
-                myTableStylese.GridColumnStyles.Add(mystylemetraj)
+                myTableStyle.GridColumnStyles.Add(mystylemetraj)
                 Dim mystylekota As New DataGridTextBoxColumn
                 With mystylekota
                     .MappingName = "Кота"
@@ -373,31 +373,31 @@ Public Class Form8
                     .Width = gr.MeasureString("_Кота_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
-                myTableStylese.GridColumnStyles.Add(mystylekota)
-                Dim mystylehomin As New DataGridTextBoxColumn
-                With mystylehomin
+                myTableStyle.GridColumnStyles.Add(mystylekota)
+                Dim mystyleho As New DataGridTextBoxColumn
+                With mystyleho
                     .MappingName = "Hо (м)"
                     .HeaderText = "Hо (м)"
                     .Width = gr.MeasureString("_Hо (м)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
-                myTableStylese.GridColumnStyles.Add(mystylehomin)
-                Dim mystylehomax As New DataGridTextBoxColumn
-                With mystylehomax
+                myTableStyle.GridColumnStyles.Add(mystyleho)
+                Dim mystylehmax As New DataGridTextBoxColumn
+                With mystylehmax
                     .MappingName = "H макс. (м)"
                     .HeaderText = "H макс. (м)"
                     .Width = gr.MeasureString("_H макс. (м)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
-                myTableStylese.GridColumnStyles.Add(mystylehomax)
-                Dim mystylehminn As New DataGridTextBoxColumn
-                With mystylehminn
+                myTableStyle.GridColumnStyles.Add(mystylehmax)
+                Dim mystylehmin As New DataGridTextBoxColumn
+                With mystylehmin
                     .MappingName = "H мин. (м)"
                     .HeaderText = "H мин. (м)"
                     .Width = gr.MeasureString("_H мин. (м)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
-                myTableStylese.GridColumnStyles.Add(mystylehminn)
+                myTableStyle.GridColumnStyles.Add(mystylehmin)
                 Dim mystylevmax As New DataGridTextBoxColumn
                 With mystylevmax
                     .MappingName = "Обем на разкъсване (м3)"
@@ -405,17 +405,16 @@ Public Class Form8
                     .Width = gr.MeasureString("_Обем на разкъсване (м3)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
-                myTableStylese.GridColumnStyles.Add(mystylevmax)
+                myTableStyle.GridColumnStyles.Add(mystylevmax)
                 Dim mystyleqvmax As New DataGridTextBoxColumn
                 With mystyleqvmax
                     .MappingName = "Дебит на разкъсване (л/с)"
                     .HeaderText = "Дебит на разкъсване (л/с)"
-                    .Width = 0.5 * .HeaderText.Length * Font.GetHeight
                     .Width = gr.MeasureString("_Дебит на разкъсване (л/с)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
-                myTableStylese.GridColumnStyles.Add(mystyleqvmax)
-                DataGrid1.TableStyles.Add(myTableStylese)
+                myTableStyle.GridColumnStyles.Add(mystyleqvmax)
+                DataGrid1.TableStyles.Add(myTableStyle)
                 DataGrid1.DataSource = myDataTable
             Case 3, 5
                 aC_ID = New DataColumn
@@ -588,8 +587,8 @@ Public Class Form8
                         myDataTable.Rows.Add(aRow)
                     Next
                 End If
-                Dim myTableStylese1 As New DataGridTableStyle
-                With myTableStylese1
+                Dim myTableStyle As New DataGridTableStyle
+                With myTableStyle
                     .MappingName = "TablaValores"
                     .GridColumnStyles.Add(mystylenumero)
                 End With
@@ -600,7 +599,7 @@ Public Class Form8
                     .Width = gr.MeasureString("_Метраж_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
-                myTableStylese1.GridColumnStyles.Add(mystylemetraj)
+                myTableStyle.GridColumnStyles.Add(mystylemetraj)
                 Dim mystylekota As New DataGridTextBoxColumn
                 With mystylekota
                     .MappingName = "Кота"
@@ -610,56 +609,56 @@ Public Class Form8
                     .Width = gr.MeasureString("12345678", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
-                myTableStylese1.GridColumnStyles.Add(mystylekota)
-                Dim mystylehominn As New DataGridTextBoxColumn
-                With mystylehominn
+                myTableStyle.GridColumnStyles.Add(mystylekota)
+                Dim mystyleho As New DataGridTextBoxColumn
+                With mystyleho
                     .MappingName = "Hо (м)"
                     .HeaderText = "Hо (м)  "
                     .Width = gr.MeasureString("12345678", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
-                myTableStylese1.GridColumnStyles.Add(mystylehominn)
-                Dim mystylehmida As New DataGridTextBoxColumn
-                With mystylehmida
+                myTableStyle.GridColumnStyles.Add(mystyleho)
+                Dim mystyleh As New DataGridTextBoxColumn
+                With mystyleh
                     .MappingName = "H момент. (м)"
                     .HeaderText = "H момент. (м)"
                     .Width = gr.MeasureString("_H момент. (м)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
-                myTableStylese1.GridColumnStyles.Add(mystylehmida)
-                Dim mystylehmaxn As New DataGridTextBoxColumn
-                With mystylehmaxn
+                myTableStyle.GridColumnStyles.Add(mystyleh)
+                Dim mystylehmax As New DataGridTextBoxColumn
+                With mystylehmax
                     .MappingName = "H макс. (м)"
                     .HeaderText = "H макс. (м)"
                     .Width = gr.MeasureString("_H макс. (м)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
-                myTableStylese1.GridColumnStyles.Add(mystylehmaxn)
-                Dim mystylehminn As New DataGridTextBoxColumn
-                With mystylehminn
+                myTableStyle.GridColumnStyles.Add(mystylehmax)
+                Dim mystylehmin As New DataGridTextBoxColumn
+                With mystylehmin
                     .MappingName = "H мин. (м)"
                     .HeaderText = "H мин. (м)"
                     .Width = gr.MeasureString("_H мин. (м)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
-                myTableStylese1.GridColumnStyles.Add(mystylehminn)
-                Dim mystylevmaxv As New DataGridTextBoxColumn
-                With mystylevmaxv
+                myTableStyle.GridColumnStyles.Add(mystylehmin)
+                Dim mystylevmax As New DataGridTextBoxColumn
+                With mystylevmax
                     .MappingName = "Обем на разкъсване (м3)"
                     .HeaderText = "Обем на разкъсване (м3)"
                     .Width = gr.MeasureString("_Обем на разкъсване (м3)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
-                myTableStylese1.GridColumnStyles.Add(mystylevmaxv)
-                Dim mystyleqvmaxe As New DataGridTextBoxColumn
-                With mystyleqvmaxe
+                myTableStyle.GridColumnStyles.Add(mystylevmax)
+                Dim mystyleqvmax As New DataGridTextBoxColumn
+                With mystyleqvmax
                     .MappingName = "Дебит на разкъсване (л/с)"
                     .HeaderText = "Дебит на разкъсване (л/с)"
                     .Width = gr.MeasureString("_Дебит на разкъсване (л/с)_", Font).Width
                     .Alignment = HorizontalAlignment.Center
                 End With
-                myTableStylese1.GridColumnStyles.Add(mystyleqvmaxe)
-                DataGrid1.TableStyles.Add(myTableStylese1)
+                myTableStyle.GridColumnStyles.Add(mystyleqvmax)
+                DataGrid1.TableStyles.Add(myTableStyle)
                 DataGrid1.DataSource = myDataTable
         End Select
         gr.Dispose()
