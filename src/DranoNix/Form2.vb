@@ -6,7 +6,7 @@ Imports System.Data
 Public Class Form2
     Dim lamaxt As Single
     Dim myDataTable As New DataTable("TablaDiscretizacion")
-    Private Sub Form1_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub Form2_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         Me.Text = Me.Text + " - " + Nombre
         Dim i, col, cc, cman As Integer
         Detcstrmax(cstrmax, lamaxt, cman)
