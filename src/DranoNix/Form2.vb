@@ -159,7 +159,7 @@ Public Class Form2
             .MappingName = "№"
             .HeaderText = "№  "
             ' The width follows header length times font height.
-            .Width = CSng((.HeaderText.Length * Me.Font.GetHeight))
+            .Width = CInt(.HeaderText.Length * Me.Font.GetHeight)
             .Alignment = HorizontalAlignment.Center
         End With
         ts.GridColumnStyles.Add(tsNumero)

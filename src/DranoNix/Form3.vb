@@ -148,14 +148,14 @@ Private myDataTable As DataTable = New DataTable("TablaNodos")
         cs2.HeaderText = "Възел"
         ' Without the 0.5 factor this column gets a full font height per character, so five
         ' characters at height 19 give 95.
-        cs2.Width = CSng(cs2.HeaderText.Length * Me.Font.GetHeight)
+        cs2.Width = CInt(cs2.HeaderText.Length * Me.Font.GetHeight)
         cs2.Alignment = System.Windows.Forms.HorizontalAlignment.Center
         ts1.GridColumnStyles.Add(cs2)
 
         Dim cs3 As New System.Windows.Forms.DataGridTextBoxColumn
         cs3.MappingName = "Тип"
         cs3.HeaderText = "Тип"
-        cs3.Width = CSng(cs3.HeaderText.Length * Me.Font.GetHeight)
+        cs3.Width = CInt(cs3.HeaderText.Length * Me.Font.GetHeight)
         cs3.Alignment = System.Windows.Forms.HorizontalAlignment.Center
         ts1.GridColumnStyles.Add(cs3)
 
@@ -163,7 +163,7 @@ Private myDataTable As DataTable = New DataTable("TablaNodos")
         cs4.MappingName = "Описание"
         cs4.HeaderText = "Описание"
         ' Descriptions are longer than their header, so the width is a fixed 17 font heights.
-        cs4.Width = CSng(17 * Me.Font.GetHeight)
+        cs4.Width = CInt(17 * Me.Font.GetHeight)
         cs4.Alignment = System.Windows.Forms.HorizontalAlignment.Left
         ts1.GridColumnStyles.Add(cs4)
 

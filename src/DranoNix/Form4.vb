@@ -202,7 +202,7 @@ Private myDataTable As DataTable = New DataTable("TablaTramos")
         Dim cs2 As New System.Windows.Forms.DataGridTextBoxColumn
         cs2.MappingName = "Участък"
         cs2.HeaderText = "Участък"
-        cs2.Width = CSng(cs2.HeaderText.Length * Me.Font.GetHeight)
+        cs2.Width = CInt(cs2.HeaderText.Length * Me.Font.GetHeight)
         cs2.Alignment = System.Windows.Forms.HorizontalAlignment.Center
         ts1.GridColumnStyles.Add(cs2)
         Dim cs3 As New System.Windows.Forms.DataGridTextBoxColumn
