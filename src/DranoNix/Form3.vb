@@ -102,12 +102,9 @@ Private myDataTable As DataTable = New DataTable("TablaNodos")
         calpre1()
 
         Dim intcont As Integer
-        Dim inic = 1
         ' Nodes are numbered from 1 to cnudo. When cnudo is below 1 the loop does not run and the
         ' grid stays empty.
-        Dim fincont = cnudo
-
-        For intcont = inic To fincont
+        For intcont = 1 To cnudo
             Dim myDataRow As DataRow
             myDataRow = myDataTable.NewRow()
             ' The "№" column is unique and read-only. intcont never repeats, and the value is set

@@ -20,7 +20,7 @@ Private myDataTable As DataTable = New DataTable("TablaTramos")
         'Заглавие
         Me.Text = Me.Text & " - " & Nombre
         Dim column As New DataColumn()
-        Dim intcont, tnudo1, tnudo2 As Integer
+        Dim intcont As Integer
         Dim pendi, diam As Single
 
         'Номер на участъка
@@ -136,16 +136,9 @@ Private myDataTable As DataTable = New DataTable("TablaTramos")
         CU()
         calpre1()
 
-        Dim fincont As Integer
-        Dim inic = 1
-
-        fincont = ctramo
-
         ' Sections are numbered from 1 to ctramo. When ctramo is below 1 the loop does not run and
         ' the grid stays empty.
-        For intcont = inic To fincont
-            tnudo1 = nudos(intcont, 1)
-            tnudo2 = nudos(intcont, 2)
+        For intcont = 1 To ctramo
             ' Roughness and diameter are both read through indice(intcont), so sections with the
             ' same indice value show the same pair.
             pendi = cc(indice(intcont))
