@@ -21,7 +21,7 @@ Private myDataTable As DataTable = New DataTable("TablaTramos")
         Me.Text = Me.Text & " - " & Nombre
         Dim column As New DataColumn()
         Dim intcont As Integer
-        Dim pendi, diam As Single
+        Dim coef, diam As Single
 
         'Номер на участъка
         column.DataType = System.Type.GetType("System.Int32")
@@ -141,7 +141,7 @@ Private myDataTable As DataTable = New DataTable("TablaTramos")
         For intcont = 1 To ctramo
             ' Roughness and diameter are both read through indice(intcont), so sections with the
             ' same indice value show the same pair.
-            pendi = cc(indice(intcont))
+            coef = cc(indice(intcont))
             diam = dia(indice(intcont))
             Dim Vel As Single
             ' A zero diameter would divide by zero, so such a section shows a speed of 0.
@@ -166,11 +166,11 @@ Private myDataTable As DataTable = New DataTable("TablaTramos")
             myDataRow("Дължина (м)") = longi(intcont)
             Select Case formula
                 Case "H"
-                    myDataRow("C на Хазен-Уилямс") = pendi
+                    myDataRow("C на Хазен-Уилямс") = coef
                 Case "M"
-                    myDataRow("n на Манинг") = pendi
+                    myDataRow("n на Манинг") = coef
                 Case "D", ""
-                    myDataRow("Грапавина (мм)") = pendi
+                    myDataRow("Грапавина (мм)") = coef
             End Select
             ' The diameter stays in metres for the speed formula and is shown here in millimetres,
             ' so 0.2 becomes 200.
