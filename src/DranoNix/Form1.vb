@@ -362,10 +362,9 @@ Public Class Form1
         Dim v As New Form3
         v.Show()
 
-        Dim LCT As Integer = 0
         Dim flag As Int16 = 0
 
-        DErrorCH(LCT, flag)
+        DErrorCH(0, flag)
 
 
     End Sub
@@ -386,10 +385,9 @@ Public Class Form1
         Dim v As New Form4
 
         v.Show()
-        Dim LCT As Integer = 0
         Dim flag As Int16 = 0
 
-        DErrorCH(LCT, flag)
+        DErrorCH(0, flag)
     End Sub
     Private Sub MenuItem18_Click(sender As Object, e As EventArgs) Handles MenuItem18.Click
 
