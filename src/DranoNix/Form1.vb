@@ -1082,7 +1082,7 @@ titulo: '------------------------------------------
 
 
                     Form10.TextBox1.Text += Newline & Format(contsv, "d") & vbTab & _
-                           Strings.Right(Space(19) & Strings.Right(Space(19) & nudo(i), 19), 19) & vbTab & _
+                           Strings.Right(Space(19) & nudo(i), 19) & vbTab & _
                            Format(tnudo(i), "d") & dato1
 
 
@@ -1379,7 +1379,7 @@ titulo: '------------------------------------------
                         dato1 = vbTab & "Макс. дебит = " & Format(1000 * ee(j + 6), "####0.00") & " л/с"
 
                         Form10.TextBox1.Text += Newline & Format(contsv, "d") & vbTab & _
-                            Strings.Right(Space(19) & Strings.Right(Space(19) & nudo(i), 19), 19) & vbTab & _
+                            Strings.Right(Space(19) & nudo(i), 19) & vbTab & _
                            Format(tnudo(i), "d") & dato1
 
                     Case 15, 16, 48
@@ -1468,7 +1468,7 @@ titulo: '------------------------------------------
                         dato1 = vbTab & "Макс. дебит = " & Format(1000 * ee(j + 43), "####0.00") & " л/с"
 
                         Form10.TextBox1.Text += Newline & Format(contsv, "d") & vbTab & _
-                            Strings.Right(Space(19) & Strings.Right(Space(19) & nudo(i), 19), 19) & vbTab & _
+                            Strings.Right(Space(19) & nudo(i), 19) & vbTab & _
                            Format(tnudo(i), "d") & dato1
 
 
