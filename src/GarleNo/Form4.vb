@@ -28,7 +28,7 @@ Public Class Form4
         If errores() > 0 Then Exit Sub
         Me.Text += " - " + Nombre
 
-        Dim cc, dia, qq, big As Single
+        Dim cc, dia, big As Single
         Dim i, n1, n2 As Integer
 
 

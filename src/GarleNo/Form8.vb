@@ -43,10 +43,8 @@ Public Class Form8
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
         Dim nwb As New System.Text.StringBuilder
-        Dim isb As String
 
-        isb = "Итерации"
-        nwb.Append(isb & vbCrLf)
+        nwb.Append("Итерации" & vbCrLf)
 
         nwb.Append("Файл: " & Nombre & vbCrLf & vbCrLf)
         For n = 0 To myDataTable.Columns.Count - 1
@@ -943,11 +941,10 @@ Public Class Form8
         Dim lookpnr As Integer
         Dim nodoRet As Object
         Dim dhq, qini, x, xm As Single
-        Dim u1(ctramo) As Single
         Dim caudal As Double
         Dim Reynolds, d As Single
         Dim h2(ctramo) As Single
-        Dim cc15, velocidad As Single
+        Dim velocidad As Single
         Dim cambio As Short
         Dim Fila As DataRow
         Dim isave, iv, indj, itq As Integer
@@ -1029,8 +1026,7 @@ Public Class Form8
                         ' valsublk = 2 give coco = 2500, so h2 = 5000/990 − 2 ≈ 3.05, and the
                         ' ratio becomes 5000/5.05 ≈ 990.
                         If coco > dif Then ' Si el cociente es mayor que un valor de referencia
-                            cc15 = urhsmax / (0.99 * dif) - valsublk
-                            h2(ip) = cc15
+                            h2(ip) = urhsmax / (0.99 * dif) - valsublk
                         End If
                     End If
 
@@ -1045,8 +1041,7 @@ Public Class Form8
                                 ' p/urhs would divide by zero. A small h2 gives these links a
                                 ' finite slope.
                                 If dq = 0 Then
-                                    cc15 = urhsmax / dif
-                                    h2(iperm) = cc15
+                                    h2(iperm) = urhsmax / dif
                                 End If
                         End Select
                     Next iperm
@@ -1750,7 +1745,7 @@ Convergido:
     ''' </summary>
     Public Sub elslv(ByVal cnudo As Integer, ByVal xenv() As Integer, ByVal env() As Single, ByVal diag() As Single, ByVal rhs() As Single)
         Dim contor As Integer
-        Dim sparel, length As Integer
+        Dim length As Integer
         Dim nxtm2 As Integer = 0
 
         ' busca el primer término no nulo
@@ -1764,11 +1759,10 @@ Convergido:
 
         Dim pentru, last, iptr As Integer
         Dim prevln As Integer = 0
-        Dim nbe As Integer = nxtm2
         Dim term As Single
         Dim j, kenv As Integer
 
-        For j = nbe To cnudo
+        For j = nxtm2 To cnudo
             length = xenv(j + 1) - xenv(j)
             If length >= j Then length = j - 1
             term = rhs(j)
@@ -1785,8 +1779,7 @@ Convergido:
                     term = term - env(kenv) * rhs(iptr)
                     iptr = iptr + 1
                 Next
-                sparel = length
-                contor = contor + sparel
+                contor = contor + length
             End If
 
             If term = 0 Then Continue For
@@ -1803,7 +1796,7 @@ Convergido:
     ''' </summary>
     Public Sub elslv1(ByVal neqns As Integer, ByVal ifi As Integer, ByVal ixe As Integer, ByVal iba As Integer, ByVal xenv() As Integer, ByVal env() As Single, ByVal diag() As Single)
         Dim contor As Integer
-        Dim sparel, length As Integer
+        Dim length As Integer
         Dim nxtm2 As Integer = 0
 
         Do
@@ -1814,11 +1807,10 @@ Convergido:
 
         Dim pentru, last, iptr As Integer
         Dim prevln As Integer = 0
-        Dim nbe As Integer = nxtm2
         Dim term As Single
         Dim j, kenv As Integer
 
-        For j = nbe To neqns
+        For j = nxtm2 To neqns
             length = xenv(j + 1 + ifi - 1) - xenv(j + ifi - 1)
             If length >= j Then length = j - 1
             term = env(j + ixe - 1)
@@ -1832,8 +1824,7 @@ Convergido:
                     term = term - env(kenv) * env(iptr + ixe - 1)
                     iptr = iptr + 1
                 Next
-                sparel = length
-                contor = contor + sparel
+                contor = contor + length
             End If
 
             If term = 0 Then Continue For
@@ -1857,7 +1848,7 @@ Convergido:
             diag(1) = Math.Sqrt(diag(1))
             If cnudo = 1 Then Exit Sub
 
-            Dim lenrow, length, ifirst, ixenv, iband As Integer
+            Dim length, ifirst, ixenv, iband As Integer
             Dim s, compsub As Single
             Dim jenv As Integer
 
@@ -1885,8 +1876,7 @@ Convergido:
                 If compsub <= 0 Then GoTo Singular
 
                 diag(i) = Math.Sqrt(compsub)
-                lenrow = length
-                contor = contor + lenrow
+                contor = contor + length
             Next
             Exit Sub
         End If
@@ -1902,7 +1892,6 @@ Singular:
     Public Sub euslv(ByVal cnudo As Integer, ByVal xenv() As Integer, ByVal env() As Single, _
                      ByVal diag() As Single, ByVal rhs() As Single)
 
-        Dim lenglr As Integer
         Dim nxtm2 As Integer = cnudo + 1
         Dim length, lenghtj, inx, lenra, contor As Integer
         Dim td As Single
@@ -1928,8 +1917,7 @@ Singular:
                     lenra = lenra + 1
                 Next i
 
-                lenglr = length
-                contor = contor + lenglr
+                contor = contor + length
             End If
         Loop
     End Sub
@@ -2023,7 +2011,6 @@ Singular:
         Dim ListoNumAsig() As Short
         Dim delh, valorpreajuste As Single
         Dim FlujoNeto(cnudo) As Single
-        Dim hlk4, t5 As Single
         Dim ListoTramAsig(ctramo) As Short
         ReDim ListoNumAsig(cnudo)
         Dim pendientes, I, iv1, iv2, I2, iv5, iv6, iv7 As Integer
@@ -2037,9 +2024,7 @@ Singular:
                     delh = h1(I) - zn(I)
                     If delh > 0.0 Then
                         auxil = Math.Sqrt(delh)
-                        valorpreajuste = ee(idiag + 11) * auxil
-
-                        FlujoNeto(I) = valorpreajuste
+                        FlujoNeto(I) = ee(idiag + 11) * auxil
                     End If
 
                 Case 13, 14, 15, 16, 17, 18, 19, 20, 21, 22, 23, 24
@@ -2051,8 +2036,7 @@ Singular:
                         auxil = Math.Sqrt(1 - 4 * he / hi ^ 2)
                         If hi < 0 Then auxil = -auxil
 
-                        hlk4 = 0.5 * hi * (-1 + auxil)
-                        FlujoNeto(I) = -hlk4
+                        FlujoNeto(I) = -(0.5 * hi * (-1 + auxil))
                     End If
 
                 Case 25, 26
@@ -2069,8 +2053,7 @@ Singular:
                         auxil = Math.Sqrt(1 - 4 * he / hi ^ 2)
                         If hi < 0 Then auxil = -auxil
 
-                        t5 = 0.5 * hi * (-1 + auxil)
-                        FlujoNeto(I) = t5
+                        FlujoNeto(I) = 0.5 * hi * (-1 + auxil)
                     End If
 
                 Case 34
@@ -2262,9 +2245,7 @@ Singular:
 
         Dim p, ra As Single
         Dim a, rugos, refh, diam, dq, ncor2 As Single
-        Dim sd(cnudo) As Single
         Dim discr As Single
-        Dim senv(envsze) As Single
         Dim fric, xzn, delzn, qdis, zref As Single
         Dim nodoIni, nodoFin As Integer
         Dim isub As Short
