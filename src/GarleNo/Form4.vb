@@ -28,7 +28,7 @@ Public Class Form4
         If errores() > 0 Then Exit Sub
         Me.Text += " - " + Nombre
 
-        Dim cc, dia, big As Single
+        Dim cc, dia, velocidad As Single
         Dim i, n1, n2 As Integer
 
 
@@ -144,11 +144,11 @@ Public Class Form4
             dia = Module1.dia(indice(i))
             ' A zero diameter would divide by zero, so the velocity is shown as 0.
             If dia = 0 Then
-                big = 0
+                velocidad = 0
             Else
                 ' 0.7854 is π/4, so this is |Q| divided by the pipe cross-section. For example, Q
                 ' = 0.010 m³/s in D = 0.100 m gives 0.010 / 0.007854 ≈ 1.27 m/s.
-                big = Math.Abs(qo(i)) / (0.7854 * dia ^ 2) ' [m/s]
+                velocidad = Math.Abs(qo(i)) / (0.7854 * dia ^ 2) ' [m/s]
             End If
             Dim myDataRow As DataRow
             myDataRow = myDataTable.NewRow()
@@ -172,7 +172,7 @@ Public Class Form4
             myDataRow("Диаметър (мм)") = 1000 * dia
             ' Flow keeps its sign, unlike velocity and head loss, which are both absolute.
             myDataRow("Дебит (л/с)") = Format(1000 * qo(i), "N")
-            myDataRow("Скорост (м/с)") = Format(big, "N")
+            myDataRow("Скорост (м/с)") = Format(velocidad, "N")
             ' Head loss is the absolute head difference between the end nodes, so it does not
             ' depend on which end is listed first. For example, heads of 52.30 and 49.80 give 2.50
             ' m.

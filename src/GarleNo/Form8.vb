@@ -370,11 +370,11 @@ Public Class Form8
              ByVal k() As Single, ByVal invp() As Integer, ByVal perm() As Integer, _
              ByVal xenv() As Integer, ByVal formula As String)
 
-        Dim AcumuladoX, AcumuladoY, AcumuladoX2, AcumuladoX3, AcumuladoX4, AcumuladoXY, AcumuladoX2Y As Double
+        Dim AcumuladoX, AcumuladoX2, AcumuladoX3, AcumuladoX4, AcumuladoY, AcumuladoXY, AcumuladoX2Y As Double
         Dim s8, ra, rb, rk As Double
         Dim maxlev As Integer
         Dim rugos, roc, diam, fric, Reynolds, xchezy, re, rz As Single
-        Dim ROc1 As Single
+        Dim NodoRef As Integer
         ' nbrs holds both ends of every link, so it needs 2·ctramo entries. The neighbours of node
         ' i sit at indptr(i) to indptr(i + 1) − 1. Example: links (1,2) and (2,3) give nbrs =
         ' 2,1,3,2 and indptr = 1,2,4,5.
@@ -440,7 +440,7 @@ Public Class Form8
                     ' Si se establece como Valvula de resistencia cinetica
                     k(iv) = 0
 
-                    ROc1 = indice(iv)
+                    NodoRef = indice(iv)
 
                     caux = nudos(iv, 1)
                     cAux2 = nudos(iv, 2)
@@ -456,8 +456,8 @@ Public Class Form8
                         NodoIni = nudos(iasig, 1)
                         NodoFin = nudos(iasig, 2)
 
-                        If NodoIni = ROc1 Then invp(NodoIni) = -1
-                        If NodoFin = ROc1 Then invp(NodoFin) = -1
+                        If NodoIni = NodoRef Then invp(NodoIni) = -1
+                        If NodoFin = NodoRef Then invp(NodoFin) = -1
                     Next
 
                     ' One end of the link must be reachable from that node, otherwise
@@ -656,8 +656,8 @@ Public Class Form8
                     ' numeración desde la raíz encontrada
                     perm(num) = root
                     ' A negative indptr marks a node already queued in this breadth-first pass.
-                    ' Its magnitude still gives the list start, and the loop at 694 restores the
-                    ' sign.
+                    ' Its magnitude still gives the list start, and the loop after this pass
+                    ' restores the sign.
                     indptr(root) = -indptr(root)
                     lvlend = 0
                     ccsize = 1
@@ -809,48 +809,46 @@ Public Class Form8
 
                     ' ajuste de la curva por un polinomio de segundo grado
                     AcumuladoX = 0
-                    AcumuladoY = 0
                     AcumuladoX2 = 0
                     AcumuladoX3 = 0
                     AcumuladoX4 = 0
+                    AcumuladoY = 0
                     AcumuladoXY = 0
                     AcumuladoX2Y = 0
 
-                    ' These sums follow the code, not the names: AcumuladoX = Σx, AcumuladoY =
-                    ' Σx², AcumuladoX2 = Σx³, AcumuladoX3 = Σx⁴, AcumuladoX4 = Σy, where x is
-                    ' laux2 and y is laux3.
+                    ' The sums run over the points, with x from laux2 and y from laux3.
                     For ipunto = 1 To iper2
                         AcumuladoX = AcumuladoX + laux2(ipunto)
-                        AcumuladoY = AcumuladoY + laux2(ipunto) ^ 2
-                        AcumuladoX2 = AcumuladoX2 + laux2(ipunto) ^ 3
-                        AcumuladoX3 = AcumuladoX3 + laux2(ipunto) ^ 4
-                        AcumuladoX4 = AcumuladoX4 + laux3(ipunto)
+                        AcumuladoX2 = AcumuladoX2 + laux2(ipunto) ^ 2
+                        AcumuladoX3 = AcumuladoX3 + laux2(ipunto) ^ 3
+                        AcumuladoX4 = AcumuladoX4 + laux2(ipunto) ^ 4
+                        AcumuladoY = AcumuladoY + laux3(ipunto)
                         AcumuladoXY = AcumuladoXY + laux2(ipunto) * laux3(ipunto)
                         AcumuladoX2Y = AcumuladoX2Y + laux3(ipunto) * laux2(ipunto) ^ 2
                     Next ipunto
 
                     ' s8 is the determinant of the normal equations for y ≈ ra + rb·x + rk·x². It
                     ' is zero unless there are at least three distinct x values.
-                    s8 = iper2 * AcumuladoY * AcumuladoX3 + 2.0 * AcumuladoX * AcumuladoY * AcumuladoX2 - _
-                         AcumuladoY ^ 3 - iper2 * AcumuladoX2 ^ 2 - AcumuladoX3 * AcumuladoX ^ 2
+                    s8 = iper2 * AcumuladoX2 * AcumuladoX4 + 2.0 * AcumuladoX * AcumuladoX2 * AcumuladoX3 - _
+                         AcumuladoX2 ^ 3 - iper2 * AcumuladoX3 ^ 2 - AcumuladoX4 * AcumuladoX ^ 2
 
-                    ra = AcumuladoX4 * AcumuladoY * AcumuladoX3 + AcumuladoXY * AcumuladoX2 * AcumuladoY + _
-                         AcumuladoX2Y * AcumuladoX * AcumuladoX2 - AcumuladoX2Y * AcumuladoY ^ 2 - _
-                         AcumuladoX4 * AcumuladoX2 ^ 2 - AcumuladoX * AcumuladoX3 * AcumuladoXY
+                    ra = AcumuladoY * AcumuladoX2 * AcumuladoX4 + AcumuladoXY * AcumuladoX3 * AcumuladoX2 + _
+                         AcumuladoX2Y * AcumuladoX * AcumuladoX3 - AcumuladoX2Y * AcumuladoX2 ^ 2 - _
+                         AcumuladoY * AcumuladoX3 ^ 2 - AcumuladoX * AcumuladoX4 * AcumuladoXY
                     ' Cramer's rule: ra is the constant term, rb the linear term and rk the
                     ' quadratic term.
                     ra = ra / s8
 
-                    rb = iper2 * AcumuladoXY * AcumuladoX3 + _
-                         AcumuladoX * AcumuladoX2Y * AcumuladoY + AcumuladoY * AcumuladoX4 * AcumuladoX2 - _
-                         AcumuladoXY * AcumuladoY ^ 2 - _
-                         iper2 * AcumuladoX2 * AcumuladoX2Y - AcumuladoX * AcumuladoX3 * AcumuladoX4
+                    rb = iper2 * AcumuladoXY * AcumuladoX4 + _
+                         AcumuladoX * AcumuladoX2Y * AcumuladoX2 + AcumuladoX2 * AcumuladoY * AcumuladoX3 - _
+                         AcumuladoXY * AcumuladoX2 ^ 2 - _
+                         iper2 * AcumuladoX3 * AcumuladoX2Y - AcumuladoX * AcumuladoX4 * AcumuladoY
                     rb = rb / s8
 
-                    rk = iper2 * AcumuladoY * AcumuladoX2Y + _
-                         AcumuladoX * AcumuladoX2 * AcumuladoX4 + AcumuladoY * AcumuladoX * AcumuladoXY - _
-                         AcumuladoX4 * AcumuladoY ^ 2 - _
-                         AcumuladoXY * AcumuladoX2 * iper2 - AcumuladoX2Y * AcumuladoX ^ 2
+                    rk = iper2 * AcumuladoX2 * AcumuladoX2Y + _
+                         AcumuladoX * AcumuladoX3 * AcumuladoY + AcumuladoX2 * AcumuladoX * AcumuladoXY - _
+                         AcumuladoY * AcumuladoX2 ^ 2 - _
+                         AcumuladoXY * AcumuladoX3 * iper2 - AcumuladoX2Y * AcumuladoX ^ 2
                     rk = rk / s8
 
                     ' ee48, ee49 and ee50 are the coefficients that ahai and ahps use in ee48·x² +
@@ -1710,15 +1708,15 @@ Convergido:
              ByVal xenv() As Integer, ByVal env() As Single, ByVal diag() As Single, ByVal rhs() As Single)
 
         Dim ipr As Integer
-        Dim last As Integer = xenv(iv)
-        Dim lastm1 As Integer = xenv(iv + 1) - 1
+        Dim kstrt As Integer = xenv(iv)
+        Dim kstop As Integer = xenv(iv + 1) - 1
         Dim iptr, indp, ipc As Integer
 
-        If lastm1 >= last Then
-            For indp = last To lastm1 ' bucle desde termino inferior hasta el ultimo
-                ' Row iv holds columns iv − (lastm1 − last + 1) to iv − 1. By symmetry, each entry
+        If kstop >= kstrt Then
+            For indp = kstrt To kstop ' bucle desde termino inferior hasta el ultimo
+                ' Row iv holds columns iv − (kstop − kstrt + 1) to iv − 1. By symmetry, each entry
                 ' also belongs to column iv of that earlier row.
-                iptr = indp - lastm1 - 1 + iv
+                iptr = indp - kstop - 1 + iv
                 rhs(iptr) = rhs(iptr) - env(indp) * hd
                 env(indp) = 0 ' sustituye por un cero este término
             Next
@@ -1757,7 +1755,7 @@ Convergido:
             If nxtm2 >= cnudo Then Exit Sub
         Loop
 
-        Dim pentru, last, iptr As Integer
+        Dim kstrt, kstop, iptr As Integer
         Dim prevln As Integer = 0
         Dim term As Single
         Dim j, kenv As Integer
@@ -1773,9 +1771,9 @@ Convergido:
             If length = 0 Or prevln < iptr Then
             Else
                 ' hay por lo menos una multiplicación que hacer
-                last = xenv(j + 1) - length
-                pentru = xenv(j + 1) - 1
-                For kenv = last To pentru
+                kstrt = xenv(j + 1) - length
+                kstop = xenv(j + 1) - 1
+                For kenv = kstrt To kstop
                     term = term - env(kenv) * rhs(iptr)
                     iptr = iptr + 1
                 Next
@@ -1805,7 +1803,7 @@ Convergido:
             If nxtm2 >= neqns Then Exit Sub
         Loop
 
-        Dim pentru, last, iptr As Integer
+        Dim kstrt, kstop, iptr As Integer
         Dim prevln As Integer = 0
         Dim term As Single
         Dim j, kenv As Integer
@@ -1818,9 +1816,9 @@ Convergido:
             env(j + ixe - 1) = 0
             If length = 0 Or prevln < iptr Then
             Else
-                last = xenv(j + 1 + ifi - 1) - length
-                pentru = xenv(j + 1 + ifi - 1) - 1
-                For kenv = last To pentru
+                kstrt = xenv(j + 1 + ifi - 1) - length
+                kstop = xenv(j + 1 + ifi - 1) - 1
+                For kenv = kstrt To kstop
                     term = term - env(kenv) * env(iptr + ixe - 1)
                     iptr = iptr + 1
                 Next
@@ -1893,7 +1891,7 @@ Singular:
                      ByVal diag() As Single, ByVal rhs() As Single)
 
         Dim nxtm2 As Integer = cnudo + 1
-        Dim length, lenghtj, inx, lenra, contor As Integer
+        Dim length, istrt, istop, kenv, contor As Integer
         Dim td As Single
         Dim i As Integer
 
@@ -1908,13 +1906,13 @@ Singular:
             length = xenv(nxtm2 + 1) - xenv(nxtm2)
             If length >= nxtm2 Then length = nxtm2 - 1
             If length <> 0 Then
-                lenghtj = nxtm2 - length
-                inx = nxtm2 - 1
-                lenra = xenv(nxtm2 + 1) - length
+                istrt = nxtm2 - length
+                istop = nxtm2 - 1
+                kenv = xenv(nxtm2 + 1) - length
 
-                For i = lenghtj To inx
-                    rhs(i) = rhs(i) - td * env(lenra)
-                    lenra = lenra + 1
+                For i = istrt To istop
+                    rhs(i) = rhs(i) - td * env(kenv)
+                    kenv = kenv + 1
                 Next i
 
                 contor = contor + length
@@ -2004,9 +2002,9 @@ Singular:
                              , ByVal qo() As Single, ByVal h1() As Double, _
                              ByVal zn() As Single, ByVal cnudo As Integer, ByVal ctramo As Integer)
 
-        Dim auxil, hi, he As Single
+        Dim auxil, a, b As Single
         Dim itera As Short
-        Dim faux, FlujoAsig, preuE As Single
+        Dim faux, FlujoAsig, discr As Single
         Dim lookr, lookc, NumFlujosAsig, idiag As Integer
         Dim ListoNumAsig() As Short
         Dim delh, valorpreajuste As Single
@@ -2028,32 +2026,32 @@ Singular:
                     End If
 
                 Case 13, 14, 15, 16, 17, 18, 19, 20, 21, 22, 23, 24
-                    hi = ee(idiag + 49) / ee(idiag + 48)
-                    he = (ee(idiag + 50) + ee(idiag + 37) - h1(I)) / ee(idiag + 48)
+                    a = ee(idiag + 49) / ee(idiag + 48)
+                    b = (ee(idiag + 50) + ee(idiag + 37) - h1(I)) / ee(idiag + 48)
 
-                    preuE = 1 - 4 * he / hi ^ 2
-                    If preuE > 0 Then
-                        auxil = Math.Sqrt(1 - 4 * he / hi ^ 2)
-                        If hi < 0 Then auxil = -auxil
+                    discr = 1 - 4 * b / a ^ 2
+                    If discr > 0 Then
+                        auxil = Math.Sqrt(1 - 4 * b / a ^ 2)
+                        If a < 0 Then auxil = -auxil
 
-                        FlujoNeto(I) = -(0.5 * hi * (-1 + auxil))
+                        FlujoNeto(I) = -(0.5 * a * (-1 + auxil))
                     End If
 
                 Case 25, 26
                     ' Válvula de Globo
                     auxil = 1 + ((1 - ee(idiag + 7)) * ee(idiag + 1) * ee(idiag + 14)) ^ 2 * ee(idiag + 12) / ee(idiag + 13)
-                    hi = -2 * ee(idiag + 1) * ee(idiag + 7) * ee(idiag + 14)
-                    he = (ee(idiag + 1) * ee(idiag + 7) * ee(idiag + 14)) ^ 2 - _
+                    a = -2 * ee(idiag + 1) * ee(idiag + 7) * ee(idiag + 14)
+                    b = (ee(idiag + 1) * ee(idiag + 7) * ee(idiag + 14)) ^ 2 - _
                          ((1 - ee(idiag + 7)) * ee(idiag + 1) * ee(idiag + 14)) ^ 2 / ee(idiag + 13) * (h1(I) - ee(idiag + 11))
-                    hi = hi / auxil
-                    he = he / auxil
+                    a = a / auxil
+                    b = b / auxil
 
-                    preuE = 1 - 4 * he / hi ^ 2
-                    If preuE > 0 Then
-                        auxil = Math.Sqrt(1 - 4 * he / hi ^ 2)
-                        If hi < 0 Then auxil = -auxil
+                    discr = 1 - 4 * b / a ^ 2
+                    If discr > 0 Then
+                        auxil = Math.Sqrt(1 - 4 * b / a ^ 2)
+                        If a < 0 Then auxil = -auxil
 
-                        FlujoNeto(I) = 0.5 * hi * (-1 + auxil)
+                        FlujoNeto(I) = 0.5 * a * (-1 + auxil)
                     End If
 
                 Case 34
