@@ -378,10 +378,10 @@ Public Class Form8
         ' nbrs holds both ends of every link, so it needs 2·ctramo entries. The neighbours of node
         ' i sit at indptr(i) to indptr(i + 1) − 1. Example: links (1,2) and (2,3) give nbrs =
         ' 2,1,3,2 and indptr = 1,2,4,5.
-        Dim indptr(cnudo + 1) As Object
-        Dim nbrs(2 * ctramo + 1) As Object
-        Dim laux2(10) As Object
-        Dim laux3(10) As Object
+        Dim indptr(cnudo + 1) As Integer
+        Dim nbrs(2 * ctramo + 1) As Integer
+        Dim laux2(10) As Single
+        Dim laux3(10) As Single
         Dim Flag As Short
         Dim isub, iper2, ListoTramAsig As Short
         Dim iv, itot, indk, ndeg, iasig, kasig, jcol, inodo, ipunto, ip As Integer
@@ -561,11 +561,11 @@ Public Class Form8
                         invp(nlvl) = lbegin
                         For ilev = lbegin To lvlend
                             node = perm(num - 1 + ilev)
-                            jstrt = CInt(indptr(node))
-                            jstop = CInt(indptr(node + 1) - 1)
+                            jstrt = indptr(node)
+                            jstop = indptr(node + 1) - 1
                             If jstop >= jstrt Then
                                 For jn = jstrt To jstop
-                                    nbr = CInt(nbrs(jn))
+                                    nbr = nbrs(jn)
                                     If xenv(nbr) <> 0 Then
                                         ccsize = ccsize + 1
                                         perm(num - 1 + ccsize) = nbr
@@ -597,10 +597,10 @@ Public Class Form8
                                 For jn = jstrt To ccsize
                                     node = perm(num - 1 + jn)
                                     degree = 0
-                                    jstrt = CInt(indptr(node))
-                                    jstop = CInt(indptr(node + 1) - 1)
+                                    jstrt = indptr(node)
+                                    jstop = indptr(node + 1) - 1
                                     For kpos = jstrt To jstop
-                                        nbr = CInt(nbrs(kpos))
+                                        nbr = nbrs(kpos)
                                         If xenv(nbr) > 0 Then degree = degree + 1
                                     Next
                                     If degree < mindeg Then
@@ -623,11 +623,11 @@ Public Class Form8
                                 invp(nlvl) = lbegin
                                 For ilev = lbegin To lvlend
                                     node = perm(num - 1 + ilev)
-                                    jstrt = CInt(indptr(node))
-                                    jstop = CInt(indptr(node + 1) - 1)
+                                    jstrt = indptr(node)
+                                    jstop = indptr(node + 1) - 1
                                     If jstop >= jstrt Then
                                         For jn = jstrt To jstop
-                                            nbr = CInt(nbrs(jn))
+                                            nbr = nbrs(jn)
                                             If xenv(nbr) <> 0 Then
                                                 ccsize = ccsize + 1
                                                 perm(num - 1 + ccsize) = nbr
@@ -666,12 +666,12 @@ Public Class Form8
                         lvlend = ccsize
                         For ilev = lbegin To lvlend
                             node = perm(num - 1 + ilev)
-                            jstrt = CInt(-indptr(node))
-                            jstop = CInt(Math.Abs(indptr(node + 1)) - 1)
+                            jstrt = -indptr(node)
+                            jstop = Math.Abs(indptr(node + 1)) - 1
                             deg = 0
                             If jstop >= jstrt Then
                                 For jn = jstrt To jstop
-                                    nbr = CInt(nbrs(jn))
+                                    nbr = nbrs(jn)
                                     If xenv(nbr) <> 0 Then
                                         deg = deg + 1
                                         If indptr(nbr) < 0 Then Continue For
@@ -702,11 +702,11 @@ Public Class Form8
                             lvlend = lnbr
                             For ilev = lbegin To lvlend
                                 node = perm(ilev)
-                                jstrt = CInt(indptr(node))
-                                jstop = CInt(indptr(node + 1) - 1)
+                                jstrt = indptr(node)
+                                jstop = indptr(node + 1) - 1
                                 fnbr = lnbr + 1
                                 For jn = jstrt To jstop
-                                    nbr = CInt(nbrs(jn))
+                                    nbr = nbrs(jn)
                                     If xenv(nbr) <> 0 Then
                                         lnbr = lnbr + 1
                                         xenv(nbr) = 0
@@ -764,12 +764,12 @@ Public Class Form8
         For inodo = 1 To cnudo
             xenv(inodo) = envsze
             nrecf = perm(inodo)
-            jstrt = CInt(indptr(nrecf))
-            jstop = CInt(indptr(nrecf + 1) - 1)
+            jstrt = indptr(nrecf)
+            jstop = indptr(nrecf + 1) - 1
             If jstop >= jstrt Then
                 minfsub = inodo
                 For jn = jstrt To jstop
-                    natf = CInt(nbrs(jn))
+                    natf = nbrs(jn)
                     natf = invp(natf)
                     If natf < minfsub Then minfsub = natf
                 Next
@@ -921,7 +921,7 @@ Public Class Form8
         Dim r, p, coco, ra, diferencia, qdis As Single
         Dim ip As Integer
         Dim a, b As Single
-        Dim valemi As Object
+        Dim valemi As Integer
         Dim relax, refh, diam, rugos As Single
         Dim dq As Double
         Dim ncor2 As Single
@@ -930,14 +930,14 @@ Public Class Form8
         Dim senv(envsze) As Single
         Dim fric, urhs, urhsmax, valsublk, hguess, xzn, delzn, zref As Single
         Dim iperm, lookc, lookr, ipiv, lookp, ka As Integer
-        Dim isub As Object
+        Dim isub As Integer
         Dim ivalve As Integer
         Dim maxitr As Short
         Dim neighbr, row, colum, kd, lkndep As Integer
         Dim dif As Single
         Dim dqdh As Double
         Dim lookpnr As Integer
-        Dim nodoRet As Object
+        Dim nodoRet As Integer
         Dim dhq, qini, x, xm As Single
         Dim caudal As Double
         Dim Reynolds, d As Single
