@@ -125,31 +125,31 @@ Public Class Form3
         Next
 
 
-        Dim findx As New DataGridTableStyle
+        Dim TableStyle As New DataGridTableStyle
         ' This must equal the DataTable name, or the grid ignores this style and falls back to
         ' default columns.
-        findx.MappingName = "TablaNodos"
+        TableStyle.MappingName = "TablaNodos"
 
         Dim Col0 As New DataGridTextBoxColumn
         Col0.MappingName = "№"
         Col0.HeaderText = "№"
         Col0.Width = 0.5 * Col0.HeaderText.Length * Me.Font.GetHeight
         Col0.Alignment = HorizontalAlignment.Center
-        findx.GridColumnStyles.Add(Col0)
+        TableStyle.GridColumnStyles.Add(Col0)
 
         Dim Col1 As New DataGridTextBoxColumn
         Col1.MappingName = "Възел"
         Col1.HeaderText = "Възел"
         Col1.Width = Col1.HeaderText.Length * Me.Font.GetHeight
         Col1.Alignment = HorizontalAlignment.Center
-        findx.GridColumnStyles.Add(Col1)
+        TableStyle.GridColumnStyles.Add(Col1)
 
         Dim Col2 As New DataGridTextBoxColumn
         Col2.MappingName = "Тип"
         Col2.HeaderText = "Тип"
         Col2.Width = Col2.HeaderText.Length * Me.Font.GetHeight
         Col2.Alignment = HorizontalAlignment.Center
-        findx.GridColumnStyles.Add(Col2)
+        TableStyle.GridColumnStyles.Add(Col2)
 
         Dim Col3 As New DataGridTextBoxColumn
         Col3.MappingName = "Описание"
@@ -157,7 +157,7 @@ Public Class Form3
         ' Descriptions run longer than their header, so this column gets a fixed 17 font heights.
         Col3.Width = 17 * Me.Font.GetHeight
         Col3.Alignment = HorizontalAlignment.Left
-        findx.GridColumnStyles.Add(Col3)
+        TableStyle.GridColumnStyles.Add(Col3)
 
         Dim Col4 As New DataGridTextBoxColumn
         Col4.MappingName = "Напор (м)"
@@ -166,21 +166,21 @@ Public Class Form3
         ' header at a 19 px font height gives about 85 px.
         Col4.Width = 0.5 * Col4.HeaderText.Length * Me.Font.GetHeight
         Col4.Alignment = HorizontalAlignment.Center
-        findx.GridColumnStyles.Add(Col4)
+        TableStyle.GridColumnStyles.Add(Col4)
 
         Dim Col5 As New DataGridTextBoxColumn
         Col5.MappingName = "Кота (м)"
         Col5.HeaderText = "Кота (м)"
         Col5.Width = 0.5 * Col5.HeaderText.Length * Me.Font.GetHeight
         Col5.Alignment = HorizontalAlignment.Center
-        findx.GridColumnStyles.Add(Col5)
+        TableStyle.GridColumnStyles.Add(Col5)
 
         Dim Col6 As New DataGridTextBoxColumn
         Col6.MappingName = "Налягане (м)"
         Col6.HeaderText = "Налягане (м)"
         Col6.Width = 0.5 * Col6.HeaderText.Length * Me.Font.GetHeight
         Col6.Alignment = HorizontalAlignment.Center
-        findx.GridColumnStyles.Add(Col6)
+        TableStyle.GridColumnStyles.Add(Col6)
 
 
         Dim Col7 As New DataGridTextBoxColumn
@@ -188,9 +188,9 @@ Public Class Form3
         Col7.HeaderText = "Дебит (л/с)"
         Col7.Width = 0.5 * Col7.HeaderText.Length * Me.Font.GetHeight
         Col7.Alignment = HorizontalAlignment.Center
-        findx.GridColumnStyles.Add(Col7)
+        TableStyle.GridColumnStyles.Add(Col7)
 
-        DataGrid1.TableStyles.Add(findx)
+        DataGrid1.TableStyles.Add(TableStyle)
 
         ' Bind the DataGrid to the DataTable.
         DataGrid1.DataSource = myDataTable

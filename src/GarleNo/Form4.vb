@@ -180,9 +180,9 @@ Public Class Form4
             myDataTable.Rows.Add(myDataRow)
         Next
 
-        Dim findxA As New DataGridTableStyle
+        Dim TableStyle As New DataGridTableStyle
         ' This must equal the DataTable name, or the grid ignores the style.
-        findxA.MappingName = "TablaTramos"
+        TableStyle.MappingName = "TablaTramos"
 
         Dim g As Graphics = Me.CreateGraphics()
         Dim Col0 As New DataGridTextBoxColumn
@@ -192,42 +192,42 @@ Public Class Form4
         ' of the header, and "123456" leaves room for six digits.
         Col0.Width = g.MeasureString("123456", Me.Font).Width
         Col0.Alignment = HorizontalAlignment.Center
-        findxA.GridColumnStyles.Add(Col0)
+        TableStyle.GridColumnStyles.Add(Col0)
 
         Dim Col1 As New DataGridTextBoxColumn
         Col1.MappingName = "Участък"
         Col1.HeaderText = "Участък"
         Col1.Width = g.MeasureString("_Участък_", Me.Font).Width
         Col1.Alignment = HorizontalAlignment.Center
-        findxA.GridColumnStyles.Add(Col1)
+        TableStyle.GridColumnStyles.Add(Col1)
 
         Dim Col2 As New DataGridTextBoxColumn
         Col2.MappingName = "Тип"
         Col2.HeaderText = "Тип"
         Col2.Width = g.MeasureString("_Тип_", Me.Font).Width
         Col2.Alignment = HorizontalAlignment.Center
-        findxA.GridColumnStyles.Add(Col2)
+        TableStyle.GridColumnStyles.Add(Col2)
 
         Dim Col3 As New DataGridTextBoxColumn
         Col3.MappingName = "От възел"
         Col3.HeaderText = "От възел"
         Col3.Width = g.MeasureString("_От възел_", Me.Font).Width
         Col3.Alignment = HorizontalAlignment.Center
-        findxA.GridColumnStyles.Add(Col3)
+        TableStyle.GridColumnStyles.Add(Col3)
 
         Dim Col4 As New DataGridTextBoxColumn
         Col4.MappingName = "До възел"
         Col4.HeaderText = "До възел"
         Col4.Width = g.MeasureString("_Do възел_", Me.Font).Width
         Col4.Alignment = HorizontalAlignment.Center
-        findxA.GridColumnStyles.Add(Col4)
+        TableStyle.GridColumnStyles.Add(Col4)
 
         Dim Col5 As New DataGridTextBoxColumn
         Col5.MappingName = "Дължина (м)"
         Col5.HeaderText = "Дължина (м)"
         Col5.Width = g.MeasureString("_Дължина (м)_", Me.Font).Width
         Col5.Alignment = HorizontalAlignment.Center
-        findxA.GridColumnStyles.Add(Col5)
+        TableStyle.GridColumnStyles.Add(Col5)
 
         Dim Col6 As New DataGridTextBoxColumn
 
@@ -245,30 +245,30 @@ Public Class Form4
         ' This column is sized from the roughness label whichever formula supplies the header.
         Col6.Width = g.MeasureString("_Грапавина (мм)_", Me.Font).Width
         Col6.Alignment = HorizontalAlignment.Center
-        findxA.GridColumnStyles.Add(Col6)
+        TableStyle.GridColumnStyles.Add(Col6)
 
         Dim Col7 As New DataGridTextBoxColumn
         Col7.MappingName = "Дебит (л/с)"
         Col7.HeaderText = "Дебит (л/с)"
         Col7.Width = g.MeasureString("_Дебит (л/с)_", Me.Font).Width
         Col7.Alignment = HorizontalAlignment.Center
-        findxA.GridColumnStyles.Add(Col7)
+        TableStyle.GridColumnStyles.Add(Col7)
 
         Dim Col8 As New DataGridTextBoxColumn
         Col8.MappingName = "Скорост (м/с)"
         Col8.HeaderText = "Скорост (м/с)"
         Col8.Width = g.MeasureString("_Скорост (м/с)_", Me.Font).Width
         Col8.Alignment = HorizontalAlignment.Center
-        findxA.GridColumnStyles.Add(Col8)
+        TableStyle.GridColumnStyles.Add(Col8)
 
         Dim Col9 As New DataGridTextBoxColumn
         Col9.MappingName = "Загуба на напор (м)"
         Col9.HeaderText = "Загуба на напор (м)"
         Col9.Width = g.MeasureString("_Загуба на напор (м)_", Me.Font).Width
         Col9.Alignment = HorizontalAlignment.Center
-        findxA.GridColumnStyles.Add(Col9)
+        TableStyle.GridColumnStyles.Add(Col9)
         g.Dispose()
-        DataGridView1.TableStyles.Add(findxA)
+        DataGridView1.TableStyles.Add(TableStyle)
 
         ' Bind the DataGrid to the DataTable.
         DataGridView1.DataSource = myDataTable

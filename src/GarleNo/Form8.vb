@@ -734,7 +734,7 @@ Public Class Form8
                         Loop While lnbr > lvlend
 
                         ' invierte el orden (Cuthill-McKee inverso)
-                        lmitad = CInt(Fix(ccsize / 2))
+                        lmitad = ccsize \ 2
                         ll = ccsize
                         For ip = 1 To lmitad
                             temp = perm(ll)
@@ -2177,7 +2177,6 @@ Singular:
 
         Dim lktn As Integer
         Dim itr As Short
-        Dim nturl As Short
         Dim inurl, iv2 As Integer
 
         ' Buscar los caudales y comprobar que existe una sola incognita
@@ -2214,7 +2213,7 @@ Singular:
                         TListo(lktn) = 1
 
                         ' Siguiente nudo, el del otro extremo del tramo
-                        nturl = AsignarGasto(inurl, QANudo, NListo, TListo)
+                        AsignarGasto(inurl, QANudo, NListo, TListo)
                     Else
                         qo(lktn) = QANudo(i)
                         inurl = nudos(lktn, 1)
@@ -2222,7 +2221,7 @@ Singular:
                         TListo(lktn) = 1
 
                         ' Siguiente nudo, el del otro extremo del tramo
-                        nturl = AsignarGasto(inurl, QANudo, NListo, TListo)
+                        AsignarGasto(inurl, QANudo, NListo, TListo)
                     End If
 
                     AsignarGasto = 1
