@@ -384,7 +384,7 @@ Public Class Form8
         Dim laux3(10) As Single
         Dim Flag As Short
         Dim isub, iper2, ListoTramAsig As Short
-        Dim iv, itot, indk, ndeg, iasig, kasig, jcol, inodo, ipunto, ip As Integer
+        Dim iv, itot, indk, iasig, kasig, jcol, inodo, ipunto, ip As Integer
         Dim NodoIni, NodoFin, caux, cAux2 As Integer
         Dim num, root, nlvl, lvlend, ccsize, lbegin, lvsize, node, jstrt, jstop, nbr As Integer
         Dim ilev, jn, mindeg, degree, nunlvl, nunlvl2, deg, lnbr, fnbr, kpos, ll, temp, lmitad As Integer
@@ -503,15 +503,15 @@ Public Class Form8
         itot = 0
         indptr(1) = 1
         For indk = 1 To cnudo
-            For ndeg = 1 To ctramo
-                If nudos(ndeg, 1) = indk Then
+            For iv = 1 To ctramo
+                If nudos(iv, 1) = indk Then
                     itot = itot + 1
-                    nbrs(itot) = nudos(ndeg, 2)
-                ElseIf nudos(ndeg, 2) = indk Then
+                    nbrs(itot) = nudos(iv, 2)
+                ElseIf nudos(iv, 2) = indk Then
                     itot = itot + 1
-                    nbrs(itot) = nudos(ndeg, 1)
+                    nbrs(itot) = nudos(iv, 1)
                 End If
-            Next ndeg
+            Next iv
 
             indptr(indk + 1) = itot + 1
         Next
@@ -1946,7 +1946,7 @@ Singular:
         Dim taux() As Short
         Dim naux(cnudo) As Short
         taux = New Short(ctramo) {}
-        Dim n, m, lktraos, lkfils As Integer
+        Dim n, m As Integer
 
         naux(1) = 1
 
@@ -1962,33 +1962,33 @@ Singular:
         ' once, so there are at most ctramo productive sweeps.
         Do
             flag = 0
-            For lktraos = 1 To ctramo
-                If taux(lktraos) = 0 Then
-                    lkcaux = nudos(lktraos, 1)
-                    lkraux = nudos(lktraos, 2)
+            For m = 1 To ctramo
+                If taux(m) = 0 Then
+                    lkcaux = nudos(m, 1)
+                    lkraux = nudos(m, 2)
                     If naux(lkcaux) <> 0 Then
                         If naux(lkraux) = 0 Then
                             naux(lkraux) = 1
-                            taux(lktraos) = 1
+                            taux(m) = 1
                             flag = 1
                         End If
                     ElseIf naux(lkraux) <> 0 Then
                         naux(lkcaux) = 1
-                        taux(lktraos) = 1
+                        taux(m) = 1
                         flag = 1
                     End If
                 End If
-            Next lktraos
+            Next m
         Loop While flag = 1
 
         ' flag is reused here: within the sweeps it meant something changed, but now it means the
         ' network is disconnected.
-        For lkfils = 1 To cnudo
-            If naux(lkfils) = 0 Then
+        For n = 1 To cnudo
+            If naux(n) = 0 Then
                 flag = 1
                 Exit Sub
             End If
-        Next lkfils
+        Next n
 
     End Sub
 
@@ -2011,7 +2011,7 @@ Singular:
         Dim FlujoNeto(cnudo) As Single
         Dim ListoTramAsig(ctramo) As Short
         ReDim ListoNumAsig(cnudo)
-        Dim pendientes, I, iv1, iv2, I2, iv5, iv6, iv7 As Integer
+        Dim pendientes, I, iv As Integer
 
         For I = 1 To cnudo
             idiag = ijoe(I)
@@ -2083,33 +2083,33 @@ Singular:
         Next
 
         ' Inicializa el Flujo de Salida de todos los tramos
-        For iv1 = 1 To ctramo
+        For iv = 1 To ctramo
             ' Type-4 links keep their flow from qo and count as already known.
-            If TTRAMO(iv1) = 4 Then
-                lookr = nudos(iv1, 1)
-                lookc = nudos(iv1, 2)
-                FlujoNeto(lookc) = -qo(iv1)
-                FlujoNeto(lookr) = qo(iv1)
-                ListoTramAsig(iv1) = 1
+            If TTRAMO(iv) = 4 Then
+                lookr = nudos(iv, 1)
+                lookc = nudos(iv, 2)
+                FlujoNeto(lookc) = -qo(iv)
+                FlujoNeto(lookr) = qo(iv)
+                ListoTramAsig(iv) = 1
             Else
-                ListoTramAsig(iv1) = 0
+                ListoTramAsig(iv) = 0
             End If
         Next
 
         ' Inicializa el estado de las válvulas independiente del flujo neto indicado
-        For iv2 = 1 To cnudo
+        For I = 1 To cnudo
             ' Type-7 nodes are marked done, so no link flow is derived from them.
-            If tnudo(iv2) = 7 Then
-                ListoNumAsig(iv2) = 1
+            If tnudo(I) = 7 Then
+                ListoNumAsig(I) = 1
             End If
         Next
 
         Do
             itera = 0
 
-            For I2 = 1 To cnudo
-                itera = itera Or AsignarGasto(I2, FlujoNeto, ListoNumAsig, ListoTramAsig)
-            Next I2
+            For I = 1 To cnudo
+                itera = itera Or AsignarGasto(I, FlujoNeto, ListoNumAsig, ListoTramAsig)
+            Next I
 
             ' No node could be resolved in this pass, so some loop remains open. One link is fixed
             ' from qo and propagation starts again from both of its ends.
@@ -2119,27 +2119,27 @@ Singular:
                 FlujoAsig = 0
                 NumFlujosAsig = 0
 
-                For iv5 = 1 To ctramo
-                    If ListoTramAsig(iv5) = 0 Then
-                        lookr = nudos(iv5, 1)
-                        lookc = nudos(iv5, 2)
+                For iv = 1 To ctramo
+                    If ListoTramAsig(iv) = 0 Then
+                        lookr = nudos(iv, 1)
+                        lookc = nudos(iv, 2)
                         faux = Math.Abs(h1(lookr) - h1(lookc))
 
                         If faux > FlujoAsig Then
                             FlujoAsig = faux
-                            NumFlujosAsig = iv5
+                            NumFlujosAsig = iv
                         End If
                     End If
                 Next
 
                 If NumFlujosAsig = 0 Then
                     ' elige cualquier tramo no asignado
-                    For iv6 = 1 To ctramo
-                        If ListoTramAsig(iv6) = 0 Then
-                            lookr = nudos(iv6, 1)
-                            lookc = nudos(iv6, 2)
+                    For iv = 1 To ctramo
+                        If ListoTramAsig(iv) = 0 Then
+                            lookr = nudos(iv, 1)
+                            lookc = nudos(iv, 2)
                             FlujoAsig = faux
-                            NumFlujosAsig = iv6
+                            NumFlujosAsig = iv
                             Exit For
                         End If
                     Next
@@ -2157,8 +2157,8 @@ Singular:
 
             pendientes = 0
 
-            For iv7 = 1 To ctramo
-                If ListoTramAsig(iv7) = 0 Then
+            For iv = 1 To ctramo
+                If ListoTramAsig(iv) = 0 Then
                     pendientes = pendientes + 1
                     Exit For
                 End If
@@ -2177,21 +2177,21 @@ Singular:
 
         Dim lktn As Integer
         Dim itr As Short
-        Dim inurl, iv2 As Integer
+        Dim inurl, iv As Integer
 
         ' Buscar los caudales y comprobar que existe una sola incognita
         If NListo(i) = 0 Then ' caso que todavía no se ha establecido el caudal
             itr = 0
-            For iv2 = 1 To ctramo
-                If TListo(iv2) = 0 Then
-                    If nudos(iv2, 1) = i Then
+            For iv = 1 To ctramo
+                If TListo(iv) = 0 Then
+                    If nudos(iv, 1) = i Then
                         ' Es inicio de la conducción
                         itr = itr + 1
-                        lktn = -iv2
-                    ElseIf nudos(iv2, 2) = i Then
+                        lktn = -iv
+                    ElseIf nudos(iv, 2) = i Then
                         ' Es final del tramo
                         itr = itr + 1
-                        lktn = iv2
+                        lktn = iv
                     End If
                 End If
             Next
