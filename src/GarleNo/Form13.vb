@@ -9,8 +9,7 @@ Public Class Form13
     End Sub
 
     Private Sub Form13_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim ii As Integer, j As Integer
-        j = 0
+        Dim ii As Integer
 
         For ii = 1 To cnudo
             Select Case tnudo(ii)
@@ -18,7 +17,6 @@ Public Class Form13
                 ' will map to the wrong nodes.
                 Case 8, 9, 11, 12, 13, 14, 15, 16, 17, 18, 19, 20, 21, 22, 23, 24, 25, 26, 32, 35, 36, 37
                     ListBox1.Items.Add(nudo(ii))
-                    If j = 0 Then j = ii
             End Select
 
         Next
@@ -41,16 +39,12 @@ Public Class Form13
         DataGridView2.Columns(1).SortMode = DataGridViewColumnSortMode.NotSortable
         ' Position 1 matches SelectedIndex 0 set above, so the first listed node is shown on
         ' opening.
-        j = NodoEspecial(1)
-        ResultadosPorTipoDeNodo(j)
+        ResultadosPorTipoDeNodo(NodoEspecial(1))
     End Sub
 
     Private Sub ListBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListBox1.Click
-        Dim i As Integer, j As Integer
         ' SelectedIndex counts from 0 but NodoEspecial counts special nodes from 1.
-        i = ListBox1.SelectedIndex + 1
-        j = NodoEspecial(i)
-        ResultadosPorTipoDeNodo(j)
+        ResultadosPorTipoDeNodo(NodoEspecial(ListBox1.SelectedIndex + 1))
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
@@ -62,11 +56,10 @@ Public Class Form13
     ''' </summary>
     Public Sub ResultadosPorTipoDeNodo(ByVal ii As Integer)
 
-        Dim hn As Single, hp As Single, pefecto As Single, er As Single, hdotal As Single, pw As Single, pmotor As Single '(2to 8, 11 to 24, 25, 26)
-        Dim hj As Single
-        Dim qbomba As Single, qnudo As Single, hcontrol As Single, hrequerida As Single, hh As Single
+        Dim hn As Single, pefecto As Single, pw As Single, pmotor As Single '(2to 8, 11 to 24, 25, 26)
+        Dim qbomba As Single, qnudo As Single, hh As Single
         Dim qd As Single, hd As Single, hs As Single, hi As Single
-        Dim j As Integer, jj As Integer, jt As Integer, ijt As Integer, k As Integer, i As Integer, inudo As Integer, a As Integer, l As Integer, m As Integer
+        Dim j As Integer, jt As Integer, ijt As Integer, i As Integer, a As Integer
         Dim m1 As Short
         Dim po(0 To 10), qo(0 To 10), pc(0 To 5) As Single
         a = ijoe(ii)
@@ -159,7 +152,6 @@ Public Class Form13
             Case 25, 26
                 'Turbina hidroeléctrica C.H.E. en el nudo XX
                 'Turbina fotovoltaica C.H.E. en el nudo XX
-                a = ijoe(ii)
                 ' The sign is flipped so that turbine outflow shows as a positive value.
                 qnudo = -rhs(ii)
                 ' With zero turbines qd stays 0.
@@ -240,7 +232,6 @@ Public Class Form13
                 DataGridView2.Rows.Add("Мощност помпа", Format(pw, "###0.00") & " kW")
                 DataGridView2.Rows.Add("Мощност мотор", Format(pmotor, "###0.00") & " kW")
             Case 35
-                a = ijoe(ii)
                 DataGridView2.Rows.Add("Получен дебит", Format(-rhs(ii) * 1000.0!, "#####0.00") & " л/с")
                 DataGridView2.Rows.Add("Номинално налягане", Format(ee(a + 5), "###0.00") & " м")
                 DataGridView2.Rows.Add("Получено налягане", Format(h1(ii) - zn(ii), "###0.00") & " м")
@@ -253,7 +244,6 @@ Public Class Form13
                 End If
                 DataGridView2.Rows.Add("Загуби на напор", Format(hh, "###0.00") & " м")
             Case 36
-                a = ijoe(ii)
                 DataGridView2.Rows.Add("Кота водно ниво", Format(ee(a + 3), "###0.00") & "  м")
                 DataGridView2.Rows.Add("Дебит помпена станция", Format(ee(a + 1), "#####0.00") & " л/с")
                 hi = h1(ii) + ee(a + 2) - ee(a + 3)
@@ -271,7 +261,6 @@ Public Class Form13
                     End If
                 End If
             Case 37
-                a = ijoe(ii)
                 DataGridView2.Rows.Add("Кота водно ниво ", Format(ee(a + 3), "###0.00") & "  м")
                 jt = CInt(ee(a + 4))
                 DataGridView2.Rows.Add("Контролен възел", Trim(nudo(jt)))
