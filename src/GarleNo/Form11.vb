@@ -96,8 +96,7 @@ Public Class Form11
         ' Ya tenemos la estructura de la columna. Ahora vamos
         ' a añadir datos a esa estructura.
         ' 
-        Dim i As Integer = 1
-        For x = i To ctramo
+        For x = 1 To ctramo
             myDataRow = myDataTable.NewRow()
             ' Rows get their numbers from x, matching the 1-based shared arrays, so row n shows
             ' element n.
@@ -167,8 +166,7 @@ Public Class Form11
         myDataColumn.Unique = False
         ' Añadimos la columna al objeto DataTable
         myDataTable1.Columns.Add(myDataColumn)
-        i = 1
-        For x = i To cindice
+        For x = 1 To cindice
             myDataRow = myDataTable1.NewRow()
             myDataRow("№") = x
             myDataRow("Диаметър (мм)") = dia(x)
@@ -203,7 +201,7 @@ Public Class Form11
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim usau, sdos As String, ksl As Integer, x, xx As Integer, ii As Integer
+        Dim desde, hasta As String, ksl As Integer, x, xx As Integer, ii As Integer
         ' The section count becomes the grid's row count, so rows deleted in the grid shrink
         ' ctramo. Grid rows are 0-based and the shared arrays 1-based, hence the x - 1 below.
         ctramo = myDataTable.Rows.Count
@@ -231,12 +229,12 @@ Public Class Form11
 
             For x = 1 To ctramo
                 tramo(x) = myDataTable.Rows(x - 1).Item("Участък")
-                usau = myDataTable.Rows(x - 1).Item("От възел")
-                sdos = myDataTable.Rows(x - 1).Item("До възел")
+                desde = myDataTable.Rows(x - 1).Item("От възел")
+                hasta = myDataTable.Rows(x - 1).Item("До възел")
                 ' Node names are matched against nudo ignoring leading and trailing spaces, and
                 ' the first match wins.
                 For xx = 1 To cnudo
-                    If Trim(usau) = Trim(nudo(xx)) Then
+                    If Trim(desde) = Trim(nudo(xx)) Then
                         nudos(x, 1) = xx
                         Exit For
                     End If
@@ -244,14 +242,14 @@ Public Class Form11
                 ' When no name matches, the For ends with xx = cnudo + 1, which is how the miss is
                 ' detected. The message is shown and OK stops there: the form stays open and no
                 ' change is recorded, as when the diameter table fails below.
-                If (xx = cnudo + 1) Then ShowMsg("В списъка на възли няма възел " & usau & " (вж. участък " & tramo(x) & ")", "", ShowMsgImage.Critical, "Грешка") : Exit Sub
+                If (xx = cnudo + 1) Then ShowMsg("В списъка на възли няма възел " & desde & " (вж. участък " & tramo(x) & ")", "", ShowMsgImage.Critical, "Грешка") : Exit Sub
                 For xx = 1 To cnudo
-                    If Trim(sdos) = Trim(nudo(xx)) Then
+                    If Trim(hasta) = Trim(nudo(xx)) Then
                         nudos(x, 2) = xx
                         Exit For
                     End If
                 Next
-                If (xx = cnudo + 1) Then ShowMsg("В списъка на възли няма възел " & sdos & " (вж. участък " & tramo(x) & ")", "", ShowMsgImage.Critical, "Грешка") : Exit Sub
+                If (xx = cnudo + 1) Then ShowMsg("В списъка на възли няма възел " & hasta & " (вж. участък " & tramo(x) & ")", "", ShowMsgImage.Critical, "Грешка") : Exit Sub
                 TTRAMO(x) = myDataTable.Rows(x - 1).Item("Тип")
                 longi(x) = Convert.ToDecimal(myDataTable.Rows(x - 1).Item("Дължина (м)"))
                 indice(x) = Convert.ToInt32(myDataTable.Rows(x - 1).Item("№ диаметър"))
