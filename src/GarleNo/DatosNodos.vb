@@ -1,9 +1,7 @@
 Public Class DatosNodos
 
     Dim myDataTable As New DataTable("TablaNodos")
-    Dim myDataTable1 As New DataTable("DatosEspecificos")
     Dim myDataTable2 As New DataTable("CurvaDeBomba")
-    Dim n As Int16
     ''' <summary>
     ''' iprevio is the 1-based row of the cell just left, jprevio its column, and tnudoprevio the
     ''' type of that node when its cell was entered.
@@ -361,7 +359,7 @@ Public Class DatosNodos
         ' types 7 and 13–24 get a nonzero count. For every other type cden stays 0 and the loop
         ' adds no rows.
         cden(0) = 0
-        Dim j As Int16, ttgrid3 As Int16
+        Dim j As Int16
         cden(7) = 1 'j=T1 de lohdat.for
         nfe(7, 1) = 1
 
@@ -395,8 +393,7 @@ Public Class DatosNodos
         End Select
 
 
-        ttgrid3 = tnudo(i)
-        Select Case ttgrid3
+        Select Case tnudo(i)
 
             Case 13 To 24, 32, 48
 
