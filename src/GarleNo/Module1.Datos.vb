@@ -163,10 +163,7 @@ Module Module1
         'PROGRAMA PARA DETECTAR ERRORES EN LOS DATOS INTRODUCIDOS
         '=======================================================
         Dim Fila, Col, resp2, n1, n2, jo As Integer
-        Dim seu As Boolean
-        Dim nt1() As Single = New Single(10) {}
-        Dim ns1() As Single = New Single(10) {}
-        Dim ntr1() As String = New String(10) {}
+        Dim conectado As Boolean
         Dim errore As Integer = 0
         Dim resp3 As Short
 
@@ -216,16 +213,16 @@ Module Module1
                 ' For each node number, scan the sections for one that has it at either end. The
                 ' jump to 4 ends the scan at the first match. If ctramo is 0 and the user chose to
                 ' continue, every node is reported here.
-                seu = False
+                conectado = False
                 For Col = 1 To ctramo
                     n1 = nudos(Col, 1)
                     n2 = nudos(Col, 2)
                     If n1 = Fila Or n2 = Fila Then
-                        seu = True
+                        conectado = True
                         GoTo 4
                     End If
                 Next Col
-4:              If Not seu Then
+4:              If Not conectado Then
                     'HAY NUDOS QUE NO COINCIDEN CON LOS TRAMOS. NO PROSIGUE EL PROGRAMA.
                     errore = errore + 1
                     resp2 = ShowMsg(" Възелът " + nudo(Fila) + " не участва в никой участък." + vbCrLf + _
@@ -618,7 +615,7 @@ Salir:
         Dim HCERO As Single
         Dim QMAX As Single
         Dim A As Single
-        Dim k1, k2, p10, p9, jo1, jo2 As Integer
+        Dim k1, k2, npuntos, iguales, jo1, jo2 As Integer
         Dim zq(10) As Single, zh(10) As Single
 
         If ee(jo + 1) <= 0 Then
@@ -645,7 +642,7 @@ Salir:
             End If
         End If
         ' * ERROR GRAVE NUMERO 5: DOS CAUDALES IGUALES EN LOS DATOS DE LA BOMBA
-        p9 = 0
+        iguales = 0
         ' Compares the first three flow points in a cycle: offset 5 with 6, 6 with 7, and 7 with 5
         ' (k2 wraps to 5). Points after the third are not compared. Exact equality is used, so
         ' nearly equal flows pass.
@@ -653,11 +650,11 @@ Salir:
             k2 = k1 + 1
             If k2 > 7 Then k2 = 5
             If ee(jo + k1) = ee(jo + k2) Then
-                p9 = 1
+                iguales = 1
             End If
         Next k1
         ' * ERROR MODERADO NUMERO 6: FORMA CONVEXA DE LA CURVA CAUDAL-ALTURA
-        If p9 Then
+        If iguales Then
             errores = errores + 1
             If ShowMsg("Възел: " + nudo(i) + _
                        Chr(13) + Chr(10) + _
@@ -672,15 +669,15 @@ Salir:
             Exit Function
         End If
         ' ee(jo + 4) is the number of curve points, rounded to Integer. Flows come from offsets 5
-        ' to 4 + p10 and heads from ten places further on. For example, p10 = 4 reads flows at 5
-        ' to 8 and heads at 15 to 18. p10 must be at most 10, since zq and zh use indices 1 to 10.
-        p10 = CInt(ee(jo + 4))
-        For jo1 = 5 To 4 + p10
+        ' to 4 + npuntos and heads from ten places further on. For example, npuntos = 4 reads flows at 5
+        ' to 8 and heads at 15 to 18. npuntos must be at most 10, since zq and zh use indices 1 to 10.
+        npuntos = CInt(ee(jo + 4))
+        For jo1 = 5 To 4 + npuntos
             jo2 = jo1 - 4
             zq(jo2) = ee(jo + jo1)
             zh(jo2) = ee(jo + jo1 + 10)
         Next jo1
-        parabola(zq, zh, HCERO, QMAX, A, p10)
+        parabola(zq, zh, HCERO, QMAX, A, npuntos)
         ' A is the Q² coefficient of the fit H = HCERO + QMAX*Q + A*Q². A positive value means the
         ' curve bends upward. If the fit has no unique solution, A can be NaN, and this test then
         ' does not fire.
