@@ -251,11 +251,11 @@ Module Module1
                         If ee(jo + 5) <= 0 Then
                             errore = errore + 1
                             resp2 = ShowMsg("Възел: " + nudo(Fila) + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             "Номинален напор <= 0" + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             " Изпълнението не е възможно." + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             " Изпълнението не е възможно.", "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                             If resp2 = DialogResult.No Then
                                 GoTo Salir
@@ -265,9 +265,9 @@ Module Module1
                         If ee(jo + 6) <= 0 Then
                             errore = errore + 1
                             resp2 = ShowMsg("Възел: " + nudo(Fila) + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             "Номинален дебит <= 0" + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             " Изпълнението не е възможно.", _
                                             "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                             If resp2 = DialogResult.No Then
@@ -293,9 +293,9 @@ Module Module1
                         If ee(jo + 1) <= 0 Then
                             errore = errore + 1
                             resp2 = ShowMsg("Възел: " + nudo(Fila) + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             "Брой турбини = 0" + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             " Изпълнението не е възможно.", _
                                             "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                             If resp2 = DialogResult.No Then
@@ -306,9 +306,9 @@ Module Module1
                         If ee(jo + 2) <= 0 Then
                             errore = errore + 1
                             resp2 = ShowMsg("Възел: " + nudo(Fila) + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             "Oбороти/мин <= 0" + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             " Изпълнението не е възможно.", _
                                             "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                             If resp2 = DialogResult.No Then
@@ -322,9 +322,9 @@ Module Module1
                         If ee(jo + 4 + 9) <= 0 Then
                             errore = errore + 1
                             resp2 = ShowMsg("Възел: " + nudo(Fila) + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             "Номинален напор = 0." + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             " Изпълнението не е възможно.", _
                                             "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                             If resp2 = DialogResult.No Then
@@ -334,9 +334,9 @@ Module Module1
                         If ee(jo + 4 + 10) <= 0 Then
                             errore = errore + 1
                             resp2 = ShowMsg("Възел: " + nudo(Fila) + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             "Номинален дебит = 0" + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             " Изпълнението не е възможно.", _
                                             "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                             If resp2 = DialogResult.No Then
@@ -346,9 +346,9 @@ Module Module1
                         If ee(jo + 10) <= 0 Then
                             errore = errore + 1
                             resp2 = ShowMsg("Възел: " + nudo(Fila) + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             "Q с което са изчислени = 0." + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             " Изпълнението не е възможно.", _
                                             "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                             If resp2 = DialogResult.No Then
@@ -365,9 +365,9 @@ Module Module1
                         If ee(jo + 1) <= 0 Then
                             errore = errore + 1
                             resp2 = ShowMsg("Възел: " + nudo(Fila) + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             "Брой турбини = 0" + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             " Изпълнението не е възможно.", _
                                             "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                             If resp2 = DialogResult.No Then
@@ -383,9 +383,9 @@ Module Module1
                         If ee(jo + 5) <= 0 Then
                             errore = errore + 1
                             resp2 = ShowMsg("Възел: " + nudo(Fila) + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             "Номинален напор <= 0" + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             " Изпълнението не е възможно.", _
                                             "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                             If resp2 = DialogResult.No Then
@@ -396,9 +396,9 @@ Module Module1
                         If ee(jo + 6) <= 0 Then
                             errore = errore + 1
                             resp2 = ShowMsg("Възел: " + nudo(Fila) + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             "Mаксимален дебит <= 0" + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             " Изпълнението не е възможно.", _
                                             "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                             If resp2 = DialogResult.No Then
@@ -414,9 +414,9 @@ Module Module1
                         If ee(jo + 1) <= 0 Then
                             errore = errore + 1
                             resp2 = ShowMsg("Възел: " + nudo(Fila) + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             "Дебит на помпената станция <= 0" + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             " Изпълнението не е възможно.", _
                                             "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                             If resp2 = DialogResult.No Then
@@ -430,9 +430,9 @@ Module Module1
                         If ee(jo + 1) <= 0 Then
                             errore = errore + 1
                             resp2 = ShowMsg("Възел: " + nudo(Fila) + _
-                            Chr(13) + Chr(10) + _
+                            vbCrLf + _
                             "Q с което са изчислени <= 0" + _
-                            Chr(13) + Chr(10) + _
+                            vbCrLf + _
                             " Изпълнението не е възможно.", _
                             "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                             If resp2 = DialogResult.No Then
@@ -443,9 +443,9 @@ Module Module1
                         If ee(jo + 4) <= 0 Then
                             errore = errore + 1
                             resp2 = ShowMsg("Възел: " + nudo(Fila) + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             "Пореден номер на контрония възел <= 0" + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             " Изпълнението не е възможно.", _
                                             "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                             If resp2 = DialogResult.No Then
@@ -473,9 +473,9 @@ Module Module1
                         If longi(Fila) <= 0 Then
                             errore = errore + 1
                             resp2 = ShowMsg("Участък: " + tramo(Fila) + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             "Дължина = 0" + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             " Изпълнението не е възможно.", _
                                                     "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                             If resp2 = DialogResult.No Then
@@ -489,9 +489,9 @@ Module Module1
                         If jo <= 0 Then
                             errore = errore + 1
                             resp2 = ShowMsg("Участък: " + tramo(Fila) + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             "№ на диаметър = 0" + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             " Изпълнението не е възможно.", _
                                                  "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                             'El valor 7 es respuesta no.
@@ -504,9 +504,9 @@ Module Module1
                             If cc(jo) <= 0 Then
                                 errore = errore + 1
                                 resp2 = ShowMsg("Участък: " + tramo(Fila) + _
-                                                Chr(13) + Chr(10) + _
+                                                vbCrLf + _
                                                 "Коефицент/Грапавина = 0" + _
-                                                Chr(13) + Chr(10) + _
+                                                vbCrLf + _
                                                 " Изпълнението не е възможно.", _
                                                 "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                                 If resp2 = DialogResult.No Then
@@ -518,8 +518,8 @@ Module Module1
                         If dia(jo) <= 0 Then
                             errore = errore + 1
                             resp2 = ShowMsg("Участък: " + tramo(Fila) + _
-                                            Chr(13) + Chr(10) + _
-                                            "Диаметър = 0.          " + Chr(13) + Chr(10) + _
+                                            vbCrLf + _
+                                            "Диаметър = 0.          " + vbCrLf + _
                                             " Изпълнението не е възможно.", _
                                                     "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                             If resp2 = DialogResult.No Then
@@ -535,9 +535,9 @@ Module Module1
                         If jo <= 0 Then
                             errore = errore + 1
                             resp2 = ShowMsg("Участък: " + tramo(Fila) + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             "№ на диаметър = 0" + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             " Изпълнението не е възможно.", _
                                                     "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                             If resp2 = DialogResult.No Then
@@ -550,9 +550,9 @@ Module Module1
                         If cc(jo) <= 0 Then
                             errore = errore + 1
                             resp2 = ShowMsg("Участък: " + tramo(Fila) + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             " Коефицент = 0" + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             " Изпълнението не е възможно.", _
                                                     "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                             If resp2 = DialogResult.No Then
@@ -562,9 +562,9 @@ Module Module1
                         If dia(jo) <= 0 Then
                             errore = errore + 1
                             resp2 = ShowMsg("Участък: " + tramo(Fila) + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             "Диаметър = 0" + _
-                                            Chr(13) + Chr(10) + _
+                                            vbCrLf + _
                                             " Изпълнението не е възможно.", _
                                                     "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
                             If resp2 = DialogResult.No Then
@@ -583,9 +583,9 @@ Module Module1
                         '=======================================================================
                         errore = errore + 1
                         resp2 = ShowMsg("Участък: " + tramo(Fila) + _
-                                        Chr(13) + Chr(10) + _
+                                        vbCrLf + _
                                         " Неправилен тип на участък" + _
-                                        Chr(13) + Chr(10) + _
+                                        vbCrLf + _
                                         " Изпълнението не е възможно.", _
                                         "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните")
 
@@ -621,7 +621,7 @@ Salir:
         If ee(jo + 1) <= 0 Then
             errores = errores + 1
             If ShowMsg("Възел: " + nudo(i) + _
-                       Chr(13) + Chr(10) + _
+                       vbCrLf + _
                        "Брой помпи = 0. Изпълнението не е възможно.", _
                        "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните") = DialogResult.No Then
                 checkbom = 2
@@ -632,9 +632,9 @@ Salir:
         If ee(jo + 36) <= 0 Then
             errores = errores + 1
             If ShowMsg("Възел: " + nudo(i) + _
-                       Chr(13) + Chr(10) + _
+                       vbCrLf + _
                        "Q с което са изчислени = 0" + _
-                       Chr(13) + Chr(10) + _
+                       vbCrLf + _
                        " Изпълнението не е възможно.", _
                        "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните") = DialogResult.No Then
                 checkbom = 2
@@ -657,9 +657,9 @@ Salir:
         If iguales Then
             errores = errores + 1
             If ShowMsg("Възел: " + nudo(i) + _
-                       Chr(13) + Chr(10) + _
+                       vbCrLf + _
                        " Еднакви дебити в данните за характериситката на помпата." + _
-                       Chr(13) + Chr(10) + _
+                       vbCrLf + _
                        " Изпълнението не е възможно.", _
                        "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните") = DialogResult.No Then
                 checkbom = 2
@@ -684,9 +684,9 @@ Salir:
         If A > 0 Then
             errores = errores + 1
             If ShowMsg("Възел: " + nudo(i) + _
-                       Chr(13) + Chr(10) + _
+                       vbCrLf + _
                        "Вдлъбната форма на характеристиката на помпата." + _
-                       Chr(13) + Chr(10) + _
+                       vbCrLf + _
                        " Изпълнението не е възможно.", _
                        "Желаете ли да се провери за други грешки?", ShowMsgImage.Confirm, "Грешка в данните") = DialogResult.No Then
                 checkbom = 2
