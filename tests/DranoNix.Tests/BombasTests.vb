@@ -93,7 +93,7 @@ Public Class BombasTests
     End Function
 
     ''' <summary>
-    ''' The issue's case from the menu: the pump trips, the head at it falls by about a Joukowsky
+    ''' Run from the menu: the pump trips, the head at it falls by about a Joukowsky
     ''' step (a ΔV/g = 420 · 0.645 / 9.81 = 28 m), the speed runs down, and the downsurge reaches
     ''' node 5 (8580 m at 420 m/s) after about 20 s.
     ''' </summary>

@@ -1,4 +1,4 @@
-' Test helper: answers the modal ShowMsg dialogs that a job opens, so that no test hangs.
+' Test helper: answers the modal ShowMsg dialogs that the program opens, so that no test hangs.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Module Dialogos
