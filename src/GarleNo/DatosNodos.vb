@@ -204,10 +204,8 @@ Public Class DatosNodos
         End If
 
         ' PorTipoDeNodo only adds rows. Both detail tables must be emptied first, or the previous
-        ' node's data would stay in the grids. The curve grid is unbound before its table is
-        ' emptied, so that it does not leave a cell of a row that is gone.
+        ' node's data would stay in the grids.
         DataGridView2.Rows.Clear()
-        DataGridView3.DataSource = Nothing
         myDataTable2.Clear()
         ' clear previous data upon selection of new cell (node)
         nodo = i
@@ -397,9 +395,8 @@ Public Class DatosNodos
 
             Case 13 To 24, 32, 48
 
-                ' The table is unbound before rows are added and rebound afterwards. Any exception
-                ' from binding is swallowed at the Try below.
-                DataGridView3.DataSource = Nothing
+                DataGridView3.Rows.Clear()
+                DataGridView3.Columns.Clear()
                 ' Determina colectia datelor datagridview3
                 DataGridView3.AllowUserToAddRows = True
                 Dim jon As Short
@@ -426,17 +423,24 @@ Public Class DatosNodos
                         myDataTable2.Rows.Add(theRow)
                     Next jon
                 End If
-                Try
-                    DataGridView3.DataSource = myDataTable2
-                Catch
-                End Try
+                ' Mono's DataGridView ends the program when a point is typed into the new-row line
+                ' of a bound grid, so the curve grid is unbound: filled here from myDataTable2.
+                For Each c As DataColumn In myDataTable2.Columns
+                    DataGridView3.Columns(DataGridView3.Columns.Add(c.ColumnName, c.ColumnName)).ValueType = c.DataType
+                Next
+                For Each r As DataRow In myDataTable2.Rows
+                    DataGridView3.Rows.Add(r.ItemArray)
+                Next
+                ' Rows.Add fills a row after it is added, when the first one is already current and
+                ' its editor open (EditOnEnter), so the editor is shown the value.
+                DataGridView3.RefreshEdit()
 
                 ' While adding is allowed, RowCount includes the empty new row. A count above 10
                 ' therefore means ten points are loaded, and no further rows may be added.
                 If DataGridView3.RowCount > 10 Then DataGridView3.AllowUserToAddRows = False
             Case Else
-                DataGridView3.DataSource = Nothing
                 DataGridView3.Rows.Clear()
+                DataGridView3.Columns.Clear()
                 DataGridView1.Refresh()
         End Select
         DataGridView3.Enabled = True
@@ -490,7 +494,9 @@ Public Class DatosNodos
     End Sub
 
     Private Sub DataGridView3_RowLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView3.RowLeave
-        ' RowCount includes the new-row placeholder while adding is allowed.
-        If DataGridView3.RowCount > 10 Then DataGridView3.AllowUserToAddRows = False
+        ' RowCount includes the new-row placeholder while adding is allowed. The placeholder goes
+        ' once the move has ended: Mono's DataGridView ends the program when the row being entered,
+        ' such as the placeholder after the tenth point, is removed during the move.
+        If DataGridView3.RowCount > 10 Then BeginInvoke(Sub() DataGridView3.AllowUserToAddRows = False)
     End Sub
 End Class

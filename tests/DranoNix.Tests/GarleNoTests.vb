@@ -244,7 +244,8 @@ Public Class GarleNoTests
     End Sub
 
     ' DatosNodos: a type typed in the Тип column shows that type's description once the cell is
-    ' left; once the curve holds ten points, leaving a row ends the adding of points.
+    ' left; the tenth point, typed into the new-row line and left as Tab leaves it, stays, and the
+    ' adding of points ends.
     <Fact>
     Public Sub DatosNodosTipoEscritoYDecimoPunto()
         GarleNoEjemplo.Ejemplo.Llenar()
@@ -260,9 +261,17 @@ Public Class GarleNoTests
         g.CurrentCell = g(1, 1)
         Dim c As DataGridView = dn.DataGridView3
         Assert.Equal(10, c.RowCount)
-        CType(c.DataSource, DataTable).Rows.Add(90, 60, 60)
-        c.CurrentCell = c(0, 9)
+        c.Focus()
+        For k As Integer = 0 To 2
+            c.CurrentCell = c(k, 9)
+            c.BeginEdit(True)
+            c.EditingControl.Text = "60"
+        Next
+        c.CurrentCell = c(0, 10)
+        Application.DoEvents()
         Assert.False(c.AllowUserToAddRows)
+        Assert.Equal(10, c.RowCount)
+        Assert.Equal(60.0F, c(2, 9).Value)
     End Sub
 
     <Fact>
@@ -283,11 +292,11 @@ Public Class GarleNoTests
         Assert.Equal(cnudo, CType(dn.DataGridView1.DataSource, DataTable).Rows.Count)
         dn.DataGridView1.CurrentCell = dn.DataGridView1(1, 1)
         Assert.Equal("Кота водно ниво (м)", dn.DataGridView2.Rows(3).Cells(0).Value)
-        Assert.Equal(5, CType(dn.DataGridView3.DataSource, DataTable).Rows.Count)
+        Assert.Equal(5, dn.DataGridView3.RowCount - 1)
         dn.DataGridView3.CurrentCell = dn.DataGridView3(1, 2)
         dn.DataGridView1.CurrentCell = dn.DataGridView1(1, 2)
         Assert.Equal(3, nodo)
-        Assert.Null(dn.DataGridView3.DataSource)
+        Assert.Equal(0, dn.DataGridView3.RowCount)
         Dim textos As List(Of String) = Responder(Sub() dn.Button2.PerformClick())
         Assert.Contains("демонстративна версия", textos(0))
     End Sub
