@@ -293,8 +293,10 @@ Public Class Form8
                                 ' is a Short, so the path cannot yield more than 32767 rows.
                                 aRow("№") = kk + 1
                                 ' c1 is the running chainage along the whole path. It grows by the
-                                ' current segment's c2 after each row, so a later segment with
-                                ' different spacing continues from where the previous one ended.
+                                ' current segment's c2 before each point but a segment's first, so
+                                ' a later segment, which skips the point it shares with the one
+                                ' before, places its next point one of its own steps further on.
+                                If i > 1 Then c1 = c1 + c2
                                 aRow("Метраж") = c1.ToString("N") 'si bilo F
                                 ' The points of a segment are stored from ijo(s) + 1 to ijo(s) +
                                 ' puntos(s) in the shared arrays z, h, hmax, hmin, vmax and qvmax.
@@ -307,13 +309,13 @@ Public Class Form8
                                 aRow("Обем на разкъсване (м3)") = Module1.vmax(ii + i).ToString("N")
                                 aRow("Дебит на разкъсване (л/с)") = Module1.qvmax(ii + i).ToString("N")
                                 myDataTable.Rows.Add(aRow)
-                                c1 = c1 + c2
                                 kk += 1
                             Next
                         Else
                             For i = Module1.puntos(Math.Abs(itr)) + 1 - isgodn To 1 Step -1
                                 aRow = myDataTable.NewRow()
                                 aRow("№") = kk + 1
+                                If i < Module1.puntos(Math.Abs(itr)) Then c1 = c1 + c2
                                 aRow("Метраж") = c1.ToString("N") 'si bilo F 
                                 aRow("Кота") = Module1.z(ii + i).ToString("N") 'si bilo F 
                                 aRow("Hо (м)") = (ho(sgodn) - tota * (i - 1) - Module1.z(ii + i)).ToString("N") 'si bilo F 
@@ -322,7 +324,6 @@ Public Class Form8
                                 aRow("Обем на разкъсване (м3)") = Module1.vmax(ii + i).ToString("N")
                                 aRow("Дебит на разкъсване (л/с)") = Module1.qvmax(ii + i).ToString("N")
                                 myDataTable.Rows.Add(aRow)
-                                c1 = c1 + c2
                                 kk += 1
                             Next
                         End If
@@ -523,6 +524,7 @@ Public Class Form8
                             For i = isgodn To Module1.puntos(itr)
                                 aRow = myDataTable.NewRow()
                                 aRow("№") = kk + 1
+                                If i > 1 Then c1 = c1 + c2
                                 aRow("Метраж") = c1.ToString("N") 'si bilo F 
                                 aRow("Кота") = Module1.z(ii + i).ToString("N") 'si bilo F 
                                 aRow("Hо (м)") = (ho(sgodn) - tota * (i - 1) - Module1.z(ii + i)).ToString("N") 'si bilo F 
@@ -534,7 +536,6 @@ Public Class Form8
                                 aRow("Обем на разкъсване (м3)") = Module1.vmax(ii + i).ToString("N")
                                 aRow("Дебит на разкъсване (л/с)") = Module1.qvmax(ii + i).ToString("N")
                                 myDataTable.Rows.Add(aRow)
-                                c1 = c1 + c2
                                 kk += 1
                             Next
                         Else
@@ -551,6 +552,7 @@ Public Class Form8
                             For i = Module1.puntos(-itr) + 1 - isgodn To 1 Step -1
                                 aRow = myDataTable.NewRow()
                                 aRow("№") = kk + 1
+                                If i < Module1.puntos(-itr) Then c1 = c1 + c2
                                 aRow("Метраж") = c1.ToString("N") 'si bilo F 
                                 aRow("Кота") = Module1.z(ii + i).ToString("N") 'si bilo F 
                                 aRow("Hо (м)") = (ho(sgodn) + tota * (i - 1) - Module1.z(ii + i)).ToString("N") 'si bilo F 
@@ -560,7 +562,6 @@ Public Class Form8
                                 aRow("Обем на разкъсване (м3)") = Module1.vmax(ii + i).ToString("N")
                                 aRow("Дебит на разкъсване (л/с)") = Module1.qvmax(ii + i).ToString("N")
                                 myDataTable.Rows.Add(aRow)
-                                c1 = c1 + c2
                                 kk += 1
                             Next
                         End If

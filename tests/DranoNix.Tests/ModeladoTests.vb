@@ -138,6 +138,9 @@ Public Class ModeladoTests
         Assert.Equal(n, filas.Count)
         Assert.Equal(CSng(Format(hn(3) - z(ijo(2) + puntos(2)), "N")), filas(0)("Hо (м)"))
         Assert.Equal(CSng(Format(hn(1) - z(ijo(1) + 1), "N")), filas(n - 1)("Hо (м)"))
+        ' Pipe 1's first point after the shared node lies one of its own steps past pipe 2.
+        Assert.Equal(CSng(Format(longi(2) + longi(1) / (puntos(1) - 1), "N")), filas(puntos(2))("Метраж"))
+        Assert.Equal(CSng(Format(longi(1) + longi(2), "N")), filas(n - 1)("Метраж"))
         ' The copied table of one pipe is headed with that pipe.
         v.ListBox1.SelectedIndex = 1
         GetType(ListBox).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(v.ListBox1, {EventArgs.Empty})
