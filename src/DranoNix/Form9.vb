@@ -63,7 +63,7 @@ Public Class Form9
         ' saved.
         For i = 1 To cnudo
             rowA = rows1(i - 1)
-            If IsDBNull(rowA(1)) Then err += 1
+            If IsDBNull(rowA(1)) OrElse rowA(1) = "" Then err += 1
             If IsDBNull(rowA(2)) Then err += 1
             If IsDBNull(rowA(4)) Then err += 1
         Next i

@@ -87,6 +87,13 @@ Public Class DatosNodosTests
         Assert.Single(textos)
         Assert.Contains("Остават непопълнени полета", textos(0))
         Assert.False(f.IsDisposed)
+        ' A name cleared in the cell editor is refused too.
+        f.DataGridView1.Rows(6).Cells(1).Value = "В7"
+        f.DataGridView1.CurrentCell = f.DataGridView1(1, 3)
+        f.DataGridView1.BeginEdit(True)
+        f.DataGridView1.EditingControl.Text = ""
+        f.DataGridView1.CurrentCell = f.DataGridView1(1, 4)
+        Assert.Contains("Остават непопълнени полета", Responder(Sub() f.Button2.PerformClick()).Single())
         f.Button1.PerformClick()
         For i As Integer = 1 To cnudo
             Assert.Equal("В" & i, nudo(i))
