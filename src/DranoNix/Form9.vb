@@ -1898,18 +1898,9 @@ Public Class Form9
                     Next jj
                 End If
 
-                ' Mono's DataGridView drops or splits points typed into the new-row line of a bound
-                ' grid, so the curve grid is unbound: filled here from myDataTable2 and read back
-                ' into it by DataGridView3_Leave.
-                For Each c As DataColumn In myDataTable2.Columns
-                    DataGridView3.Columns(DataGridView3.Columns.Add(c.ColumnName, c.ColumnName)).ValueType = c.DataType
-                Next
-                For Each r As DataRow In myDataTable2.Rows
-                    DataGridView3.Rows.Add(r.ItemArray)
-                Next
-                ' Rows.Add fills a row after it is added, when the first one is already current and
-                ' its editor open (EditOnEnter), so the editor is shown the value.
-                DataGridView3.RefreshEdit()
+                ' The curve grid is unbound: filled here from myDataTable2 and read back into it by
+                ' DataGridView3_Leave.
+                LlenarSinEnlace(DataGridView3, myDataTable2)
                 ' RowCount includes the new-row line, so 10 points plus that line give 11 and stop
                 ' further additions.
                 If DataGridView3.RowCount > 10 Then

@@ -423,17 +423,8 @@ Public Class DatosNodos
                         myDataTable2.Rows.Add(theRow)
                     Next jon
                 End If
-                ' Mono's DataGridView ends the program when a point is typed into the new-row line
-                ' of a bound grid, so the curve grid is unbound: filled here from myDataTable2.
-                For Each c As DataColumn In myDataTable2.Columns
-                    DataGridView3.Columns(DataGridView3.Columns.Add(c.ColumnName, c.ColumnName)).ValueType = c.DataType
-                Next
-                For Each r As DataRow In myDataTable2.Rows
-                    DataGridView3.Rows.Add(r.ItemArray)
-                Next
-                ' Rows.Add fills a row after it is added, when the first one is already current and
-                ' its editor open (EditOnEnter), so the editor is shown the value.
-                DataGridView3.RefreshEdit()
+                ' The curve grid is unbound: filled here from myDataTable2.
+                LlenarSinEnlace(DataGridView3, myDataTable2)
 
                 ' While adding is allowed, RowCount includes the empty new row. A count above 10
                 ' therefore means ten points are loaded, and no further rows may be added.

@@ -334,4 +334,21 @@ Partial Module Module1
         Next i
     End Function
 
+    ''' <summary>
+    ''' Fills the unbound grid g with the columns and rows of t (the pump curve grids of Form9 and
+    ''' DatosNodos: Mono's DataGridView drops points typed into the new-row line of a bound grid, or
+    ''' ends the program).
+    ''' </summary>
+    Public Sub LlenarSinEnlace(ByVal g As DataGridView, ByVal t As DataTable)
+        For Each c As DataColumn In t.Columns
+            g.Columns(g.Columns.Add(c.ColumnName, c.ColumnName)).ValueType = c.DataType
+        Next
+        For Each r As DataRow In t.Rows
+            g.Rows.Add(r.ItemArray)
+        Next
+        ' Rows.Add fills a row after it is added, when the first one is already current and its
+        ' editor open (EditOnEnter), so the editor is shown the value.
+        g.RefreshEdit()
+    End Sub
+
 End Module
