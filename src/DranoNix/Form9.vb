@@ -2031,10 +2031,21 @@ Public Class Form9
     End Sub
 
     Private Sub DataGridView3_RowLeave(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView3.RowLeave
-        ' RowCount counts the new-row line: 11 points plus that line give 12.
+        ' RowCount counts the new-row line: 11 points plus that line give 12. The line goes once
+        ' the move has ended (QuitarFilaNueva): Mono's DataGridView ends the program when the row
+        ' being entered is removed during the move.
         If DataGridView3.RowCount > 11 Then
-            Me.DataGridView3.AllowUserToAddRows = False
+            RemoveHandler Application.Idle, AddressOf QuitarFilaNueva
+            AddHandler Application.Idle, AddressOf QuitarFilaNueva
         End If
+    End Sub
+
+    ' Runs when the program is idle and no message is open over the form; the over-10-points
+    ' warning that CurrentCellChanged shows during the move lets other queued work run inside it.
+    Private Sub QuitarFilaNueva(sender As Object, e As EventArgs)
+        If Not Me.Enabled Then Return
+        RemoveHandler Application.Idle, AddressOf QuitarFilaNueva
+        Me.DataGridView3.AllowUserToAddRows = False
     End Sub
 
 End Class

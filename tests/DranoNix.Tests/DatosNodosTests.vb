@@ -267,6 +267,19 @@ Public Class DatosNodosTests
         Ir(f, 1)
         Assert.Equal(5, g.RowCount - 1)
         Assert.Equal(40.0F, ee(ijoe(1) + 19))
+        ' An 11th point typed (the grid warns) and moved on from: the new-row line goes, the point
+        ' stays, and leaving keeps ten points.
+        escribir(5, {450, 35, 55, 500, 30, 50, 550, 25, 45, 600, 20, 40, 650, 10, 30})
+        Responder(Sub()
+                      escribir(10, {700, 5, 20})
+                      g.CurrentCell = g.Rows(11).Cells(0)
+                      Application.RaiseIdle(EventArgs.Empty)
+                  End Sub)
+        Assert.False(g.AllowUserToAddRows)
+        Assert.Equal(11, g.RowCount)
+        Assert.Equal(700.0F, g(0, 10).Value)
+        Assert.Contains("над 10 точки", Responder(Sub() f.DataGridView1.Focus()).Last())
+        Assert.Equal(10.0F, ee(ijoe(1) + 4))
     End Sub
 
     ' Type 16's last row opens Form14 on the four-quadrant curves: with none loaded, "Да" keeps the
