@@ -1537,9 +1537,10 @@ Public Class Form9
         Dim m2 As Single
 
         ' The points of the unbound grid (PorTipoDeNodo), without its new-row line, are the curve.
+        ' A cell whose editor was left empty holds "" in Mono; it goes in as DBNull.
         myDataTable2.Clear()
         For Each fila As DataGridViewRow In DataGridView3.Rows
-            If Not fila.IsNewRow Then myDataTable2.Rows.Add(fila.Cells(0).Value, fila.Cells(1).Value, fila.Cells(2).Value)
+            If Not fila.IsNewRow Then myDataTable2.Rows.Add(fila.Cells.Cast(Of DataGridViewCell)().Select(Function(c) If(Equals(c.Value, ""), DBNull.Value, c.Value)).ToArray())
         Next
 
         Select Case tnudo(nodo)
@@ -2042,9 +2043,13 @@ Public Class Form9
 
     ' Runs when the program is idle and no message is open over the form; the over-10-points
     ' warning that CurrentCellChanged shows during the move lets other queued work run inside it.
+    ' While the current cell stands in the new-row line, Mono counts that line as being added;
+    ' unless the edit is cancelled first, the line never comes back and the last point of the
+    ' next curve shown is taken for it. A node without a curve may have emptied the grid by now.
     Private Sub QuitarFilaNueva(sender As Object, e As EventArgs)
         If Not Me.Enabled Then Return
         RemoveHandler Application.Idle, AddressOf QuitarFilaNueva
+        If Me.DataGridView3.CurrentRow?.IsNewRow Then Me.DataGridView3.CancelEdit()
         Me.DataGridView3.AllowUserToAddRows = False
     End Sub
 

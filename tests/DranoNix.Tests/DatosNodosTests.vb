@@ -259,6 +259,12 @@ Public Class DatosNodosTests
         Ir(f, 1)
         Assert.Equal(4.0F, ee(ijoe(1) + 4))
         Assert.Equal({350.0F, 55.0F, 78.0F}, {ee(ijoe(1) + 8), ee(ijoe(1) + 18), ee(ijoe(1) + 28)})
+        ' A point whose head editor is left empty is stored, the empty head skipped.
+        escribir(4, {400})
+        g.CurrentCell = g.Rows(4).Cells(1)
+        g.BeginEdit(True)
+        f.DataGridView1.Focus()
+        Assert.Equal({5.0F, 400.0F}, {ee(ijoe(1) + 4), ee(ijoe(1) + 9)})
         escribir(4, {400, 40, 60})
         g.CurrentCell = g.Rows(0).Cells(0)
         f.DataGridView1.Focus()
@@ -280,6 +286,11 @@ Public Class DatosNodosTests
         Assert.Equal(700.0F, g(0, 10).Value)
         Assert.Contains("над 10 точки", Responder(Sub() f.DataGridView1.Focus()).Last())
         Assert.Equal(10.0F, ee(ijoe(1) + 4))
+        ' Shown again, the curve has its ten points, the last one too.
+        Responder(Sub() Ir(f, 2))
+        Ir(f, 1)
+        Assert.Equal(10, g.RowCount)
+        Assert.Equal(650.0F, g(0, 9).Value)
     End Sub
 
     ' Type 16's last row opens Form14 on the four-quadrant curves: with none loaded, "Да" keeps the
