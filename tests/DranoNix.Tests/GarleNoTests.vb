@@ -272,6 +272,12 @@ Public Class GarleNoTests
         Assert.False(c.AllowUserToAddRows)
         Assert.Equal(10, c.RowCount)
         Assert.Equal(60.0F, c(2, 9).Value)
+        ' The line went while the current cell stood in it: shown again, the ninth stored point
+        ' stays a point and a new-row line follows it.
+        g.CurrentCell = g(1, 0)
+        g.CurrentCell = g(1, 1)
+        Assert.Equal(10, c.RowCount)
+        Assert.Equal(ee(ijoe(2) + 13), c(0, 8).Value)
     End Sub
 
     <Fact>
