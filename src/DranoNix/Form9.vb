@@ -2043,14 +2043,10 @@ Public Class Form9
 
     ' Runs when the program is idle and no message is open over the form; the over-10-points
     ' warning that CurrentCellChanged shows during the move lets other queued work run inside it.
-    ' While the current cell stands in the new-row line, Mono counts that line as being added;
-    ' unless the edit is cancelled first, the line never comes back and the last point of the
-    ' next curve shown is taken for it. A node without a curve may have emptied the grid by now.
     Private Sub QuitarFilaNueva(sender As Object, e As EventArgs)
         If Not Me.Enabled Then Return
         RemoveHandler Application.Idle, AddressOf QuitarFilaNueva
-        If Me.DataGridView3.CurrentRow?.IsNewRow Then Me.DataGridView3.CancelEdit()
-        Me.DataGridView3.AllowUserToAddRows = False
+        CerrarFilaNueva(Me.DataGridView3)
     End Sub
 
 End Class

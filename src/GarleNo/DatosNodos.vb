@@ -487,14 +487,7 @@ Public Class DatosNodos
     Private Sub DataGridView3_RowLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView3.RowLeave
         ' RowCount includes the new-row placeholder while adding is allowed. The placeholder goes
         ' once the move has ended: Mono's DataGridView ends the program when the row being entered,
-        ' such as the placeholder after the tenth point, is removed during the move. While the
-        ' current cell stands in the placeholder, Mono counts it as being added; unless the edit is
-        ' cancelled first, it never comes back and the last point of the next curve is taken for it.
-        If DataGridView3.RowCount > 10 Then
-            BeginInvoke(Sub()
-                            If DataGridView3.CurrentRow?.IsNewRow Then DataGridView3.CancelEdit()
-                            DataGridView3.AllowUserToAddRows = False
-                        End Sub)
-        End If
+        ' such as the placeholder after the tenth point, is removed during the move.
+        If DataGridView3.RowCount > 10 Then BeginInvoke(Sub() CerrarFilaNueva(DataGridView3))
     End Sub
 End Class

@@ -351,4 +351,15 @@ Partial Module Module1
         g.RefreshEdit()
     End Sub
 
+    ''' <summary>
+    ''' Removes the new-row line of a pump curve grid that holds ten points. While the current cell
+    ''' stands in that line, Mono counts it as being added; unless the edit is cancelled first, the
+    ''' line never comes back and the last point of the next curve shown is taken for it. A node
+    ''' without a curve may have emptied the grid by then.
+    ''' </summary>
+    Public Sub CerrarFilaNueva(ByVal g As DataGridView)
+        If g.CurrentRow?.IsNewRow Then g.CancelEdit()
+        g.AllowUserToAddRows = False
+    End Sub
+
 End Module
